@@ -1,0 +1,57 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuOpenCharacter As ToolStripMenuItem
+    Friend WithEvents mnuSaveCharacter As ToolStripMenuItem
+    Friend WithEvents mnuSaveAs As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As ToolStripSeparator
+    Friend WithEvents mnuExit As ToolStripMenuItem
+    Friend WithEvents mnuGradientColors As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As ToolStripSeparator
+    Friend WithEvents RGXE2FilesToolStripMenuItem As ToolStripSeparator
+    Friend WithEvents mnuOpenCharacterDialog As ToolStripMenuItem
+    Friend WithEvents mnuEmptyOpenCharacter As ToolStripSeparator
+    Friend WithEvents ImportCharacterToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuRMMVJSONImport As ToolStripMenuItem
+    Friend WithEvents ExportCharacterToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuExportPictures As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As ToolStripSeparator
+    Friend WithEvents EditToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuUndo As ToolStripMenuItem
+    Friend WithEvents mnuRedo As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As ToolStripSeparator
+    Friend WithEvents mnuRandomizeCharacter As ToolStripMenuItem
+    Friend WithEvents mnuDefineRandomRules As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem7 As ToolStripSeparator
+    Friend WithEvents mnuImportDatabase As ToolStripMenuItem
+    Friend WithEvents mnuExportDatabase As ToolStripMenuItem
+    Friend WithEvents ImportRPGMakerMZResourcesToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuContext As ContextMenuStrip
+    Friend WithEvents mnuContextExportPictures As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As ToolStripSeparator
+    Friend WithEvents mnuAddSet As ToolStripMenuItem
+    Friend WithEvents mnuAddSetDialog As ToolStripMenuItem
+    Friend WithEvents mnuEmptyAddSet As ToolStripSeparator
+    Friend WithEvents mnuRMMVJSONImportMale As ToolStripMenuItem
+    Friend WithEvents mnuRMMVJSONImportFemale As ToolStripMenuItem
+    Friend WithEvents mnuRMMVJSONImportKid As ToolStripMenuItem
+    Friend WithEvents ToolStrip1 As ToolStrip
+    Friend WithEvents barNew As ToolStripButton
+    Friend WithEvents barOpen As ToolStripButton
+    Friend WithEvents barSet As ToolStripButton
+    Friend WithEvents barSave As ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents barUndo As ToolStripButton
+    Friend WithEvents barRedo As ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents barRnd As ToolStripButton
+    Friend WithEvents barRndRules As ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+    Friend WithEvents barExportPic As ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents barDBCategory As ToolStripButton
+    Friend WithEvents barDBTemplate As ToolStripButton
+    Friend WithEvents barGradient As ToolStripButton
+    Friend WithEvents barMaskColor As ToolStripButton
+    Friend WithEvents barResources As ToolStripButton
+End Class

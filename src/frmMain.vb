@@ -47,6 +47,7 @@ Partial Public Class frmMain
     Private chara_save_path As String
     Private timer_counter As Integer
     Private Const max_timer_counter As Integer = 2
+    Private shift_direction As Point
 
     ''' <summary>
     ''' By designer convention, this container holds the components that are not controls, such as

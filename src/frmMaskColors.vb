@@ -1,0 +1,3 @@
+Public Class frmMaskColors
+    Inherits System.Windows.Forms.Form
+End Class

@@ -324,7 +324,7 @@ Public Class frmExportPicture
             If savedPaths.Templates_Exports.ContainsKey(tkey) Then savedPaths.Templates_Exports.Remove(tkey)
             savedPaths.Templates_Exports.Add(tkey, Path.GetDirectoryName(filedialog.FileName))
             ' Save image
-            exported_picture.Save(filedialog.FileName)
+            exported_picture.Save(filedialog.FileName.Replace("\", IO.Path.DirectorySeparatorChar))
             SaveSavedPaths()
         End If
     End Sub

@@ -2193,7 +2193,7 @@ Public Class frmResources
                                 ' file behind.
                                 Dim old_path As String = GetResourceFolder() & change_file.InitialName
                                 SafeDelete(old_path)
-                                change_file.NewImage.Save(GetResourceFolder() & change_file.NewName)
+                                change_file.NewImage.Save((GetResourceFolder() & change_file.NewName).Replace("\", IO.Path.DirectorySeparatorChar))
                             Else
                                 ' The name is surely different because resource change and file change are enabled as long as the pics are here
                                 Dim old_path As String = GetResourceFolder() & change_file.InitialName
@@ -2221,7 +2221,7 @@ Public Class frmResources
                             Dim icon_path As String = GetResourceFolder() & "Icons\" & change.TimeKey & ".png"
                             SafeDelete(icon_path)
                             ' A staged icon overwrites TimeKey.png.
-                            change.NewIcon.Save(icon_path)
+                            change.NewIcon.Save(icon_path.Replace("\", IO.Path.DirectorySeparatorChar))
                         End If
 
                         ' Add this resource to the list that is going to be issued with the database

@@ -439,13 +439,13 @@ Partial Public Class genDatabase
                                             ' icon path, outside the copy batch.
                                             If resourcePrefix = "MV_Female_Body_p01" Then
                                                 _resources(resourcePrefix).AddIcon()
-                                                My.Resources.bodyF.Save(_resources(resourcePrefix).GetIconPath, ImageFormat.Png)
+                                                My.Resources.bodyF.Save(_resources(resourcePrefix).GetIconPath.Replace("\", IO.Path.DirectorySeparatorChar), ImageFormat.Png)
                                             ElseIf resourcePrefix = "MV_Kid_Body_p01" Then
                                                 _resources(resourcePrefix).AddIcon()
-                                                My.Resources.bodyK.Save(_resources(resourcePrefix).GetIconPath, ImageFormat.Png)
+                                                My.Resources.bodyK.Save(_resources(resourcePrefix).GetIconPath.Replace("\", IO.Path.DirectorySeparatorChar), ImageFormat.Png)
                                             ElseIf resourcePrefix = "MV_Male_Body_p01" Then
                                                 _resources(resourcePrefix).AddIcon()
-                                                My.Resources.bodyM.Save(_resources(resourcePrefix).GetIconPath, ImageFormat.Png)
+                                                My.Resources.bodyM.Save(_resources(resourcePrefix).GetIconPath.Replace("\", IO.Path.DirectorySeparatorChar), ImageFormat.Png)
                                             Else
                                                 AddLog(LOG_FILE.Trace, "WARNING - Imported icon not found for resource " & resourcePrefix)
                                             End If

@@ -177,13 +177,13 @@ Partial Public Class genDatabase
                                                 _resources(mid).AddIcon()
                                                 ' A built-in icon is written at once rather than
                                                 ' queued, since it has no source file to copy.
-                                                My.Resources.bodyF.Save(_resources(mid).GetIconPath(), System.Drawing.Imaging.ImageFormat.Png)
+                                                My.Resources.bodyF.Save(_resources(mid).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
                                             ElseIf mid = "MZ_Kid_Body_p01" Then
                                                 _resources(mid).AddIcon()
-                                                My.Resources.bodyK.Save(_resources(mid).GetIconPath(), System.Drawing.Imaging.ImageFormat.Png)
+                                                My.Resources.bodyK.Save(_resources(mid).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
                                             ElseIf mid = "MZ_Male_Body_p01" Then
                                                 _resources(mid).AddIcon()
-                                                My.Resources.bodyM.Save(_resources(mid).GetIconPath(), System.Drawing.Imaging.ImageFormat.Png)
+                                                My.Resources.bodyM.Save(_resources(mid).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
                                             Else
                                                 AddLog(LOG_FILE.Trace, "WARNING - Imported icon not found for resource " & mid)
                                             End If

@@ -353,7 +353,7 @@ Public Module modMain
     ''' </summary>
     Public Function LoadImage(path As String) As Image
         Try
-            Dim bmp_image As Image = Image.FromFile(path)
+            Dim bmp_image As Image = Image.FromFile(path.Replace("\", IO.Path.DirectorySeparatorChar))
             Dim ms As New MemoryStream
             bmp_image.Save(ms, ImageFormat.Png)
             bmp_image.Dispose()

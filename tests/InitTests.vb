@@ -1,9 +1,100 @@
+''' <summary>
+''' The first run, the resource imports of RPG Maker MZ and MV, and the main window set up from the
+''' database.
+''' </summary>
 Public Class InitTests
+
+    <Theory>
+    <InlineData("RPG Maker MZ", 4)>
+    <InlineData("RPG Maker MV", 4)>
+    <InlineData("Custom", 0)>
+    Public Sub EachFirstRunChoiceWritesADatabaseThatReadsBackTheSame(choice As String, templates As Integer)
+        Dim main As frmMain = InitializeThroughFrmInit(choice)
+
+        Assert.True(main.Visible)
+        Assert.True(DatabaseFilesExist())
+        Dim written As genDatabase = generatorDatabase
+        Dim read As New genDatabase
+        read.ReadDatabase()
+        Assert.Equal(templates, read.GetTemplateCount())
+        Assert.Equal(written.GetTemplateList(), read.GetTemplateList())
+        Assert.Equal(written.GetPartList(), read.GetPartList())
+        Assert.Equal(written.GetCategoryList(), read.GetCategoryList())
+        For Each category As String In written.GetCategoryList()
+            Assert.Equal(written.GetCategory(category).GetPartList(), read.GetCategory(category).GetPartList())
+        Next
+        Assert.Equal(written.GetMaskList(), read.GetMaskList())
+        For Each mask As String In written.GetMaskList()
+            Assert.Equal(written.GetMask(mask).GetArgbColor(), read.GetMask(mask).GetArgbColor())
+            Assert.Equal(written.GetMask(mask).GetAffectAll(), read.GetMask(mask).GetAffectAll())
+        Next
+        Assert.Equal(read.GetCategoryList(), main.lstCategories.Items.Cast(Of String)())
+    End Sub
+
     <Fact>
-    Public Sub Probe()
-        Dim main As frmMain = InitializeThroughFrmInit("RPG Maker MZ")
-        Assert.NotNull(main)
-        Assert.True(File.Exists(GetDatabaseFolder() & "category.dat"))
-        Console.WriteLine(GetGeneratorPath())
+    Public Sub MZImportBringsPicturesIconsAndGradientsIntoTheMainWindow()
+        InitializeThroughFrmInit("RPG Maker MZ")
+        Dim import As New frmImportMZ
+        import.Show()
+        import.txtPageDefaultMZPath.Text = MakeGeneratorFolder("MZ")
+        import.btnBeginImport.PerformClick()
+        import.btnClose.PerformClick()
+
+        AssertBodyImported("MZ_Male_Body_p01")
+        Dim read As New genDatabase
+        read.ReadDatabase()
+        Assert.Equal(Color.FromArgb(127, 0, 0).ToArgb(), read.GetGradientFromName("RMMZ Skin Color 1").GetColorArray()(127).ToArgb())
+        Assert.Equal(2, mainForm.lstElements.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub MVImportIsOfferedForAnMVFolderAndBringsItsResources()
+        InitializeThroughFrmInit("RPG Maker MV")
+        Dim import As New frmImportMV
+        import.Show()
+        Dim folder As String = MakeGeneratorFolder("MV")
+        Directory.Move(Path.Combine(folder, "Variation"), folder & "-icons")
+        import.txtPageDefaultMVPath.Text = folder
+        Assert.False(import.btnBeginImport.Enabled)
+        Directory.Move(folder & "-icons", Path.Combine(folder, "Variation"))
+        import.txtPageDefaultMVPath.Text = folder & "/"
+        import.btnBeginImport.PerformClick()
+        import.btnClose.PerformClick()
+
+        AssertBodyImported("MV_Male_Body_p01")
+        Dim read As New genDatabase
+        read.ReadDatabase()
+        Assert.Equal(2, read.GetGradients().Count)
+        Assert.Equal(2, mainForm.lstElements.Items.Count)
+    End Sub
+
+    ''' <summary>
+    ''' The resource's picture and mask were copied into Resources\ where its files say, and
+    ''' resources.dat holds it.
+    ''' </summary>
+    Private Sub AssertBodyImported(key As String)
+        Dim read As New genDatabase
+        read.ReadDatabase()
+        Dim resource As genResource = read.GetResourceFromKey(key)
+        Assert.Equal({"MZ_Skin", "MV_Skin"}.Intersect(read.GetMaskList()), resource.GetMasksList())
+        Dim picture As genResource.RESOURCE_FILE_DATA = resource.GetFiles().First(Function(f) Not f.IsMaskFile)
+        Assert.Equal(BodyGray.ToArgb(), CType(resource.GetImage(picture), Bitmap).GetPixel(143, 191).ToArgb())
+        Assert.Equal(Color.Blue.ToArgb(), CType(resource.GetIcon(), Bitmap).GetPixel(0, 0).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub MainWindowListsTheDatabaseAndShowsItsChangesAfterReloadAll()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Assert.Equal({"Male", "Female", "Kid"}, main.lstCategories.Items.Cast(Of String)())
+        Assert.Equal("Body", main.lstParts.SelectedItem)
+        Assert.Equal({"MZ_Male_Body_p01", "MZ_Male_Body_p02"}, main.lstElements.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t))
+
+        generatorDatabase.CreateCategory("Elder")
+        generatorDatabase.GetCategory("Elder").AddPart("Body")
+        generatorDatabase.DeleteResource("MZ_Male_Body_p02")
+        main.ReloadAll()
+
+        Assert.Contains("Elder", main.lstCategories.Items.Cast(Of String)())
+        Assert.Equal({"MZ_Male_Body_p01"}, main.lstElements.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
     End Sub
 End Class

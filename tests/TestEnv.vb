@@ -62,11 +62,15 @@ Public Module TestEnv
     ''' </summary>
     Public ReadOnly SkinMask As Color = Color.FromArgb(249, 193, 157)
     Public ReadOnly BodyGray As Color = Color.FromArgb(128, 128, 128)
+    ''' <summary>
+    ''' Hair color 2 of the MZ and MV databases, a mask that doesn't color every element.
+    ''' </summary>
+    Public ReadOnly Hair2Mask As Color = Color.FromArgb(184, 146, 197)
 
     ''' <summary>
     ''' A generator folder of RPG Maker MZ ("MZ") or MV ("MV") with two Male bodies for the
     ''' Character template (TV): each a gray picture whose left half is masked with the skin
-    ''' color, and its icon; and gradient pictures whose gradient n goes from black to a color
+    ''' color (p02's right half with hair color 2), and its icon; and gradient pictures whose gradient n goes from black to a color
     ''' that is red for n = 0 and green for n = 1.
     ''' </summary>
     Public Function MakeGeneratorFolder(kind As String) As String
@@ -76,9 +80,10 @@ Public Module TestEnv
         Directory.CreateDirectory(bodies)
         Directory.CreateDirectory(icons)
 
+        SaveFilled(Path.Combine(bodies, "TV_Body_p01_c.png"), 144, 192, Color.Black, SkinMask)
+        SaveFilled(Path.Combine(bodies, "TV_Body_p02_c.png"), 144, 192, Hair2Mask, SkinMask)
         For Each variation As String In {"p01", "p02"}
             SaveFilled(Path.Combine(bodies, "TV_Body_" & variation & ".png"), 144, 192, BodyGray, Nothing)
-            SaveFilled(Path.Combine(bodies, "TV_Body_" & variation & "_c.png"), 144, 192, Color.Black, SkinMask)
             SaveFilled(Path.Combine(icons, "icon_Body_" & variation & ".png"), 64, 64, Color.Blue, Nothing)
         Next
 
@@ -132,6 +137,14 @@ Public Module TestEnv
                                    Next
                                End Sub
         timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Raises a mouse event of a control (OnMouseDown, OnMouseUp, OnMouseClick) as a user's click
+    ''' does.
+    ''' </summary>
+    Public Sub RaiseMouse(control As Control, handler As String, button As MouseButtons, x As Integer, y As Integer)
+        GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {New MouseEventArgs(button, 1, x, y, 0)})
     End Sub
 
     ''' <summary>

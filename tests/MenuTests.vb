@@ -1,0 +1,142 @@
+''' <summary>
+''' The main window's File, Edit and Configuration menus: saving, opening and adding characters and
+''' sets, the recent lists, undo and redo, randomizing, the database's export and import, and the
+''' export of pictures.
+''' </summary>
+Public Class MenuTests
+
+    Private Sub AddElement(main As frmMain, key As String)
+        main.lstElements.Items.Cast(Of ListViewItem).First(Function(i) i.Text = key).Selected = True
+        main.btnAddElement.PerformClick()
+    End Sub
+
+    Private Function TempFile(extension As String) As String
+        Return Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & extension)
+    End Function
+
+    Private Function SaveAs(main As frmMain, file As String) As String
+        generatorCharacter.SetSavePath(file)
+        main.mnuSaveCharacter.PerformClick()
+        Return file
+    End Function
+
+    Private Function ResourceKeys() As IEnumerable(Of String)
+        Return generatorCharacter.GetElements().Select(Function(e) e.resource.GetKey())
+    End Function
+
+    <Fact>
+    Public Sub ASavedCharacterOpensFromTheRecentListAfterARestart()
+        Dim main As frmMain = OpenMainFormWithResources()
+        AddElement(main, "MZ_Male_Body_p01")
+        Dim file As String = SaveAs(main, TempFile(".rxgc2"))
+        Assert.Equal("RPG Maker Extended Generator - " & Path.GetFileName(file), main.Text)
+
+        main.Dispose()
+        generatorCharacter = New genCharacter
+        generatorDatabase = New genDatabase
+        generatorDatabase.ReadDatabase()
+        mainForm = New frmMain
+        mainForm.Show()
+        Assert.Empty(generatorCharacter.GetElements())
+
+        Dim recent As ToolStripItem = mainForm.mnuOpenCharacter.DropDownItems.Cast(Of ToolStripItem).Last()
+        Assert.Equal(file, recent.Tag)
+        recent.PerformClick()
+        Assert.Equal({"MZ_Male_Body_p01"}, ResourceKeys())
+        Assert.Equal(BodyGray.ToArgb(), PreviewPixel(mainForm, 10, 200).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub ASavedSetIsAddedToAnotherCharacter()
+        Dim main As frmMain = OpenMainFormWithResources()
+        AddElement(main, "MZ_Male_Body_p02")
+        Dim setFile As String = SaveAs(main, TempFile(".rxgs2"))
+        Assert.True(generatorCharacter.IsSet())
+
+        main.mnuNewCharacter.PerformClick()
+        AddElement(main, "MZ_Male_Body_p01")
+        Dim recentSet As ToolStripItem = main.mnuAddSet.DropDownItems.Cast(Of ToolStripItem).Last()
+        Assert.Equal(setFile, recentSet.Tag)
+        recentSet.PerformClick()
+
+        Assert.Equal({"MZ_Male_Body_p01", "MZ_Male_Body_p02"}, ResourceKeys())
+        Assert.Equal(2, main.lstCharacterData.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub UndoAndRedoStepThroughTheChanges()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Assert.False(main.mnuUndo.Enabled)
+        AddElement(main, "MZ_Male_Body_p01")
+        AddElement(main, "MZ_Male_Body_p02")
+
+        main.mnuUndo.PerformClick()
+        Assert.Equal({"MZ_Male_Body_p01"}, ResourceKeys())
+        Assert.True(main.barRedo.Enabled)
+        main.mnuUndo.PerformClick()
+        Assert.Empty(ResourceKeys())
+        Assert.False(main.barUndo.Enabled)
+        main.mnuRedo.PerformClick()
+        main.mnuRedo.PerformClick()
+        Assert.Equal({"MZ_Male_Body_p01", "MZ_Male_Body_p02"}, ResourceKeys())
+        Assert.Equal(2, main.lstCharacterData.Items.Count)
+
+        main.mnuUndo.PerformClick()
+        AddElement(main, "MZ_Male_Body_p01")
+        Assert.False(main.mnuRedo.Enabled)
+    End Sub
+
+    ''' <summary>
+    ''' When the rules name a set holding Body, Body comes from the set; without it, the MZ rules
+    ''' always fill Body at random.
+    ''' </summary>
+    <Fact>
+    Public Sub RandomizingTakesTheRulesSetPartsAndFillsTheCategory()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Dim setFile As String = TempFile(".rxgs2")
+        AddElement(main, "MZ_Male_Body_p02")
+        SaveAs(main, setFile)
+        main.mnuNewCharacter.PerformClick()
+        generatorDatabase.ChangeRulesSetPath(setFile)
+        generatorDatabase.ChangeRulesSetParts({"Body"}.ToList())
+        main.mnuRandomizeCharacter.PerformClick()
+        Assert.Equal({"MZ_Male_Body_p02"}, ResourceKeys())
+        Assert.True(main.mnuUndo.Enabled)
+
+        generatorDatabase.ChangeRulesSetPath("")
+        main.mnuRandomizeCharacter.PerformClick()
+        Assert.Equal({"Body"}, generatorCharacter.GetElements().Select(Function(e) e.resource.GetPart()))
+        Assert.Equal(1, main.lstCharacterData.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AnExportedDatabaseIsImportedBack()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Dim file As String = TempFile(".rxgd2")
+        generatorDatabase.ExportDatabase(file)
+
+        generatorDatabase.CreateCategory("Elder")
+        generatorDatabase.SaveCategoryDatabase(GetSafeStreamWriter(GetDatabaseFolder() & "category.dat"))
+        main.ReloadAll()
+        Assert.Equal(4, main.lstCategories.Items.Count)
+
+        main.ImportDatabaseFile(file)
+        Assert.Equal({"Male", "Female", "Kid"}, main.lstCategories.Items.Cast(Of String)())
+        Assert.DoesNotContain("Elder", IO.File.ReadAllText(GetDatabaseFolder() & "category.dat"))
+        Assert.Equal(2, main.lstElements.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ARightClickedTemplateOpensThePictureExport()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Dim selected As String = Nothing
+        RaiseMouse(main.picPreview, "OnMouseClick", MouseButtons.Right, 300, 100)
+        main.mnuContext.Close()
+        WhenShown(Of frmExportPicture)(Sub(f)
+                                           selected = f.lstTemplates.SelectedItem.ToString()
+                                           f.Close()
+                                       End Sub)
+        main.mnuContextExportPictures.PerformClick()
+        Assert.Equal("[SV] Battler", selected)
+    End Sub
+End Class

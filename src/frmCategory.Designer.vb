@@ -323,7 +323,6 @@ Partial Class frmCategory
         Me.btnPartDown.TabIndex = 17
         Me.btnPartDown.Text = "↓"
         Me.btnPartDown.UseVisualStyleBackColor = True
-        Me.btnPartDown.Visible = False
         '
         'btnPartUp
         '
@@ -334,7 +333,6 @@ Partial Class frmCategory
         Me.btnPartUp.TabIndex = 16
         Me.btnPartUp.Text = "↑"
         Me.btnPartUp.UseVisualStyleBackColor = True
-        Me.btnPartUp.Visible = False
         '
         'frmCategory
         '

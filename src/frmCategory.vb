@@ -17,8 +17,8 @@ Public Class frmCategory
 
     Private Sub SetupCategoriesAndParts()
         AddLog(LOG_FILE.Category, "Setup Categories and Parts")
-        'Start by getting all PART into a list. Order doesn't matter there.
-        Dim PartList As New List(Of String)
+        'Start by getting all PART into a list, in the database's order, which Apply saves.
+        Dim PartList As New List(Of String)(generatorDatabase.GetPartList())
         For Each CurrentCategory As String In generatorDatabase.GetCategoryList
             Dim ThisCategory As genCategory = generatorDatabase.GetCategory(CurrentCategory)
             For Each Part As String In ThisCategory.GetPartList
@@ -42,6 +42,8 @@ Public Class frmCategory
             toAdd.IsNew = False
             toAdd.InitialName = Part
             toAdd.NewName = Part
+            toAdd.InitialIndex = numberOfItems
+            toAdd.NewIndex = numberOfItems
             ' Each part's position in changes_in_parts must equal its position in lstParts and in
             ' PartList, because categories store parts by that integer index. Parts are only ever
             ' flagged as deleted and never removed, so these indices stay valid for the life of
@@ -137,6 +139,8 @@ Public Class frmCategory
         Dim NewName As String
         Dim HasBeenDeleted As Boolean
         Dim IsNew As Boolean
+        Dim InitialIndex As Integer
+        Dim NewIndex As Integer
     End Structure
 
     ''' <summary>
@@ -177,6 +181,8 @@ Public Class frmCategory
             ElseIf part.IsNew And (Not part.HasBeenDeleted) Then
                 SomethingWasChanged = True
             ElseIf part.InitialName <> part.NewName And (Not (part.IsNew Or part.HasBeenDeleted)) Then
+                SomethingWasChanged = True
+            ElseIf (part.InitialIndex <> part.NewIndex) And (Not (part.IsNew Or part.HasBeenDeleted)) Then
                 SomethingWasChanged = True
             End If
         Next
@@ -751,6 +757,61 @@ Public Class frmCategory
             lstCategories.Items(index + 1) = lowerCategory.NewName
         End If
         lstCategories.SelectedIndex = index + 1
+        RefreshGUI()
+    End Sub
+
+    ''' <summary>
+    ''' This requires a selection above index 0. It relies on btnPartUp being enabled only in that
+    ''' case.
+    ''' </summary>
+    Private Sub btnPartUp_Click(sender As Object, e As EventArgs) Handles btnPartUp.Click
+        SwapParts(lstParts.SelectedIndex, lstParts.SelectedIndex - 1)
+    End Sub
+
+    ''' <summary>
+    ''' This requires a selection below the last item. It relies on btnPartDown being disabled on
+    ''' the last item.
+    ''' </summary>
+    Private Sub btnPartDown_Click(sender As Object, e As EventArgs) Handles btnPartDown.Click
+        SwapParts(lstParts.SelectedIndex, lstParts.SelectedIndex + 1)
+    End Sub
+
+    ''' <summary>
+    ''' Swaps the selected part with its neighbour in changes_in_parts and in the list box, and
+    ''' selects it at its new place. Categories hold parts by their index in changes_in_parts, so
+    ''' both indices are swapped in every category's InitialParts and NewParts too: [A,B] with
+    ''' category {0} ticking A becomes [B,A] with {1}.
+    ''' </summary>
+    Private Sub SwapParts(index As Integer, target As Integer)
+        Dim movedPart As PartChanges = changes_in_parts(index)
+        Dim otherPart As PartChanges = changes_in_parts(target)
+        movedPart.NewIndex = target
+        otherPart.NewIndex = index
+        changes_in_parts(target) = movedPart
+        changes_in_parts(index) = otherPart
+        For Each category As CategoryChanges In changes_in_categories
+            For Each parts As List(Of Integer) In {category.InitialParts, category.NewParts}
+                For k As Integer = 0 To parts.Count - 1
+                    If parts(k) = index Then
+                        parts(k) = target
+                    ElseIf parts(k) = target Then
+                        parts(k) = index
+                    End If
+                Next
+            Next
+        Next
+        lstParts.Tag = "Updating"
+        For Each i As Integer In {index, target}
+            If changes_in_parts(i).HasBeenDeleted Then
+                lstParts.Items(i) = "{Removed} " & changes_in_parts(i).NewName
+            Else
+                lstParts.Items(i) = changes_in_parts(i).NewName
+            End If
+        Next
+        lstParts.Tag = Nothing
+        ' Re-ticks the list box from the remapped NewParts of the selected category.
+        UpdateCategoryData()
+        lstParts.SelectedIndex = target
         RefreshGUI()
     End Sub
 

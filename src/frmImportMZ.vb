@@ -80,7 +80,7 @@ Public Class frmImportMZ
 
         If k = 0 Then
             timeCloseWindow.Stop()
-            frmMain.SetupGUI()
+            mainForm.ReloadAll()
             Close()
         End If
     End Sub

@@ -200,9 +200,9 @@ Public Class frmTemplates
             txtX.Text = current_change.NewRect.X.ToString
             txtY.Text = current_change.NewRect.Y.ToString
             If current_change.NewColoring = genTemplate.COLOR_MODE.Files Then
-                optColorFiles.Select()
+                optColorFiles.Checked = True
             ElseIf current_change.NewColoring = genTemplate.COLOR_MODE.Mask Then
-                optColorMask.Select()
+                optColorMask.Checked = True
             End If
             txtNX.Text = current_change.NewNumExport.X.ToString
             txtNY.Text = current_change.NewNumExport.Y.ToString

@@ -396,7 +396,6 @@ Partial Public Class genDatabase
 
     Public Sub DeleteTemplateLayer(tkey As String, lkey As String)
         Dim EmptyKeys As New List(Of String)
-        Dim t_dir As String
         For Each resourcegroup In _resources
             Dim RemoveList As New List(Of genResource.RESOURCE_FILE_DATA)
             For Each filedata In resourcegroup.Value.GetFiles
@@ -414,10 +413,6 @@ Partial Public Class genDatabase
         For Each key In EmptyKeys
             Me.DeleteEmptyResource(key)
         Next
-
-        t_dir = modMain.GetResourceFolder() & tkey
-
-        SafeDirectoryRemoval(t_dir)
     End Sub
 
     Public Sub ModifyTemplateLayer(tkey As String, old_lkey As String, new_lkey As String)

@@ -365,7 +365,7 @@ Partial Public Class genDatabase
 
         ' Buffers locked as Format32bppArgb hold each pixel as the bytes B, G, R, A. So i moves
         ' one pixel at a time, and the alpha byte at i + 3 is left as it was.
-        For i = 0 To srcbuff.Length - 5 Step 4
+        For i = 0 To srcbuff.Length - 4 Step 4
             Dim blue As Double = srcbuff(i)
             Dim green As Double = srcbuff(i + 1)
             Dim red As Double = srcbuff(i + 2)
@@ -419,7 +419,7 @@ Partial Public Class genDatabase
                 ' Offsets into maskbuff are taken from the source buffer, so the mask image must
                 ' match the source in width and height. A mask of another width would pair pixels
                 ' from different rows.
-                For i = 0 To srcbuff.Length - 5 Step 4
+                For i = 0 To srcbuff.Length - 4 Step 4
                     ' Only B, G and R of the mask are compared; the mask's alpha is ignored.
                     If maskbuff(i) = targetcolor.B Then
                         If maskbuff(i + 1) = targetcolor.G Then

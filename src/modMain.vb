@@ -388,9 +388,10 @@ Public Module modMain
     End Function
 
     ''' <summary>
-    ''' First tries a non-recursive delete. Only on "directory not empty" (80070091) does it delete
-    ''' recursively. A lock or access denial in that second step is logged and swallowed and may
-    ''' leave the directory partly removed.
+    ''' First tries a non-recursive delete. Only on "directory not empty" (80070091, or under Mono,
+    ''' whose HResult differs, an IOException while the directory still holds entries) does it
+    ''' delete recursively. A lock or access denial in that second step is logged and swallowed and
+    ''' may leave the directory partly removed.
     ''' </summary>
     Public Sub SafeDirectoryRemoval(path As String)
         Try
@@ -400,7 +401,7 @@ Public Module modMain
                 AddLog(LOG_FILE.Trace, "WARNING - modMain.SafeDirectoryRemoval - Directory doesn't exist : " & path)
             End If
         Catch e As Exception
-            If e.HResult = &H80070091 Then
+            If e.HResult = &H80070091 OrElse (TypeOf e Is IOException AndAlso Directory.EnumerateFileSystemEntries(path).Any()) Then
                 AddLog(LOG_FILE.Trace, "WARNING - modMain.SafeDirectoryRemoval - Directory wasn't empty : " & path)
                 Try
                     Directory.Delete(path, True)
@@ -504,8 +505,38 @@ Public Module modMain
     End Sub
 
 #Region "Main Skin methods"
+    ''' <summary>
+    ''' DarkMode gives the form and, recursively, its controls a dark back color and a light fore
+    ''' color; inputs and lists take a lighter dark shade. Colors that are not system colors (a
+    ''' red warning, a transparent label) are kept. Whenever code later puts a system text color
+    ''' back (e.g. SystemColors.ControlText after a red warning), the light one replaces it.
+    ''' LightMode leaves the system's colors.
+    ''' </summary>
     Public Sub SetSkinMode(form As Form, mode As SKIN_MODE)
-
+        If mode = SKIN_MODE.LightMode Then Exit Sub
+        Dim light As Color = Color.Gainsboro
+        Dim controls As New Queue(Of Control)({form})
+        While controls.Count > 0
+            Dim c As Control = controls.Dequeue()
+            If c.BackColor.IsSystemColor Then
+                If TypeOf c Is TextBoxBase OrElse TypeOf c Is ListControl OrElse TypeOf c Is ListView Then
+                    c.BackColor = Color.FromArgb(55, 55, 60)
+                Else
+                    c.BackColor = Color.FromArgb(37, 37, 40)
+                End If
+            End If
+            ' Themed buttons and tab pages would otherwise keep the light system background.
+            If TypeOf c Is ButtonBase Then CType(c, ButtonBase).UseVisualStyleBackColor = False
+            If TypeOf c Is TabPage Then CType(c, TabPage).UseVisualStyleBackColor = False
+            If c.ForeColor.IsSystemColor Then c.ForeColor = light
+            AddHandler c.ForeColorChanged, Sub(sender, e)
+                                               Dim changed As Control = sender
+                                               If changed.ForeColor.IsSystemColor Then changed.ForeColor = light
+                                           End Sub
+            For Each child As Control In c.Controls
+                controls.Enqueue(child)
+            Next
+        End While
     End Sub
 #End Region
 

@@ -305,11 +305,10 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Follows a change of the character: preview, character list with the given element selected,
-    ''' an undo step and the title.
+    ''' Follows a change of the character, once its picture is redrawn: character list with the
+    ''' given element selected, an undo step and the title.
     ''' </summary>
     Private Sub AfterCharacterChange(selected_index As Integer)
-        RefreshPreview()
         RecreateCharacterDataList()
         If selected_index > -1 And selected_index < lstCharacterData.Items.Count Then lstCharacterData.Items(selected_index).Selected = True
         AddUndoStep()
@@ -1134,6 +1133,7 @@ Partial Public Class frmMain
 
         Dim element As genCharacter.CharacterElement = generatorCharacter.AddElement(gui_selectedElement, GetElementName(gui_selectedElement), everywhere_colors)
         generatorDatabase.RedrawElementAllTemplates(element, drawn_templates)
+        RefreshPreview()
         AfterCharacterChange(generatorCharacter.GetElements().Count - 1)
     End Sub
 
@@ -1144,6 +1144,7 @@ Partial Public Class frmMain
         Dim oldelement As genCharacter.CharacterElement = generatorCharacter.GetElements()(index)
         Dim element As genCharacter.CharacterElement = generatorCharacter.ReplaceElement(oldelement, gui_selectedElement, GetElementName(gui_selectedElement), everywhere_colors)
         generatorDatabase.RedrawElementAllTemplates(element, oldelement, drawn_templates)
+        RefreshPreview()
         AfterCharacterChange(index)
     End Sub
 
@@ -1155,6 +1156,7 @@ Partial Public Class frmMain
         generatorCharacter.RemoveElement(oldelement)
         ' The layers that the element was drawn on are drawn again without it.
         generatorDatabase.RedrawElementAllTemplates(oldelement, drawn_templates)
+        RefreshPreview()
         AfterCharacterChange(Math.Min(index, generatorCharacter.GetElements().Count - 1))
     End Sub
 

@@ -15,15 +15,6 @@ Public Class ElementTests
         Return PreviewPixel(main, at.X, at.Y).ToArgb()
     End Function
 
-    Private Sub SelectElement(main As frmMain, key As String)
-        main.lstElements.Items.Cast(Of ListViewItem).First(Function(i) i.Text = key).Selected = True
-    End Sub
-
-    Private Sub AddElement(main As frmMain, key As String)
-        SelectElement(main, key)
-        main.btnAddElement.PerformClick()
-    End Sub
-
     Private Function Keys(list As ListView) As IEnumerable(Of String)
         Return list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t)
     End Function

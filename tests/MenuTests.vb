@@ -5,11 +5,6 @@
 ''' </summary>
 Public Class MenuTests
 
-    Private Sub AddElement(main As frmMain, key As String)
-        main.lstElements.Items.Cast(Of ListViewItem).First(Function(i) i.Text = key).Selected = True
-        main.btnAddElement.PerformClick()
-    End Sub
-
     Private Function TempFile(extension As String) As String
         Return Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & extension)
     End Function

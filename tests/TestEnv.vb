@@ -140,6 +140,18 @@ Public Module TestEnv
     End Sub
 
     ''' <summary>
+    ''' Selects the resource of that key in the main window's element list.
+    ''' </summary>
+    Public Sub SelectElement(main As frmMain, key As String)
+        main.lstElements.Items.Cast(Of ListViewItem).First(Function(i) i.Text = key).Selected = True
+    End Sub
+
+    Public Sub AddElement(main As frmMain, key As String)
+        SelectElement(main, key)
+        main.btnAddElement.PerformClick()
+    End Sub
+
+    ''' <summary>
     ''' Raises a mouse event of a control (OnMouseDown, OnMouseUp, OnMouseClick) as a user's click
     ''' does.
     ''' </summary>

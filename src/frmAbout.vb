@@ -13,15 +13,16 @@ Public Class frmAbout
         Dim cString As New LinkLabel.Link
         ' The click handler opens LinkData, so changing urlSite.Text changes the opened address.
         cString.LinkData = urlSite.Text
+        cString.Length = urlSite.Text.Length
         urlSite.Links.Add(cString)
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub urlSite_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles urlSite.LinkClicked
-        System.Diagnostics.Process.Start(e.Link.LinkData.ToString, "")
+        OpenUrl(e.Link.LinkData.ToString)
     End Sub
 
 End Class

@@ -49,22 +49,20 @@ Public Class frmImportMVLike
 
         'Add the last backslash if it is not there
         If Strings.Right(folder, 1) <> "\" Then
-            ' The trailing backslash lets folder + "Variation" match the paths that GetDirectories
-            ' returns.
             folder = folder + "\"
         End If
 
         'If the directory exists, check files and properties to know if it is the right directory
         If (Directory.Exists(folder)) Then
-            ' These entries come back as full paths starting with folder, so they are matched
-            ' against folder + "Variation".
+            ' These entries come back as full paths; their last name is matched against
+            ' "Variation", whichever separator the platform put before it.
             Dim subFolders = Directory.GetDirectories(folder)
 
             'Inside, if there are no subfolders, and if it is not the Variation folder, the folder is incorrect
             'That same logic should apply for every subfolder
 
 
-            If subFolders.Contains(folder + "Variation") And subFolders.Count >= 2 Then
+            If subFolders.Select(AddressOf Path.GetFileName).Contains("Variation") And subFolders.Count >= 2 Then
                 'Everything is fine, and it can be considered as a potentially correct directory
                 is_folder_correct = True
 
@@ -76,7 +74,7 @@ Public Class frmImportMVLike
                     ' empty Root\Body fails it.
                     If Directory.GetDirectories(subFolder).Count() = 0 Then
                         'If it is the Variation folder, no need to check for subfolders
-                        If subFolder <> folder + "Variation" Then
+                        If Path.GetFileName(subFolder) <> "Variation" Then
                             is_folder_correct = False
                         End If
                     End If

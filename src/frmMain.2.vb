@@ -914,6 +914,7 @@ Partial Public Class frmMain
 
             Dim tabPage As New TabPage(gcat)
             tabPage.Controls.Add(lsvColors)
+            SetSkinMode(tabPage, generatorSkin)
             gui_listviewColors.Add(gcat, lsvColors)
         Next
 
@@ -996,8 +997,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub mnuHelp_Click(sender As Object, e As EventArgs) Handles mnuHelp.Click
-        ' On .NET Framework, passing a URL to Process.Start opens it in the default browser.
-        Process.Start("http://generator-help.example/mvxgen_tutorials.html")
+        OpenUrl("http://generator-help.example/mvxgen_tutorials.html")
 
     End Sub
 

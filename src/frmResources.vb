@@ -1500,7 +1500,7 @@ Public Class frmResources
                 Dim change As ResourceChange = changes_in_resources(change_resource_id)
                 ' One tag per line; lines are trimmed and blank ones skipped. Example: "a", "  b
                 ' ", "" gives ["a","b"]. Repeated tags within one resource are kept.
-                Dim data() As String = Split(txtTags.Text, vbNewLine)
+                Dim data() As String = txtTags.Lines
                 change.NewTags = New List(Of String)
                 For Each str As String In data
                     ' Ignore empty lines
@@ -1569,7 +1569,7 @@ Public Class frmResources
                 Dim change As ResourceChange = changes_in_resources(change_resource_id)
                 ' Same parsing as txtTags_TextChanged: one author per line, trimmed, blanks
                 ' skipped.
-                Dim data() As String = Split(txtAuthors.Text, vbNewLine)
+                Dim data() As String = txtAuthors.Lines
                 change.NewAuthors = New List(Of String)
                 For Each str As String In data
                     ' Ignore empty lines

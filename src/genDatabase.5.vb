@@ -92,9 +92,11 @@ Partial Public Class genDatabase
             Dim tempRandom As New Dictionary(Of String, String)
             Dim partRules As Integer = Val(sr.ReadLine)
             _randomRules = New genRandomizer()
+            _parts = New List(Of String)
 
             For i = 1 To partRules
                 Dim partName As String = sr.ReadLine
+                AddPart(partName)
                 ' This line is read and discarded so the category count that follows lines up.
                 sr.ReadLine()
 

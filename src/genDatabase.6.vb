@@ -317,6 +317,8 @@ Partial Public Class genDatabase
 
             Dim filesDealt As Integer = 0
             Dim dirList() As String = GetDirectories(path)
+            ' In name order, as in ImportMZFolder.
+            Array.Sort(dirList, StringComparer.OrdinalIgnoreCase)
             Dim copyFiles As New List(Of FILE_COPY_DATA)
 
             For Each dirPath As String In dirList

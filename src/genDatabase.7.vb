@@ -32,6 +32,8 @@ Partial Public Class genDatabase
             Dim ifile As Integer = 0
 
             Dim folders() As String = IO.Directory.GetDirectories(path)
+            ' In name order, as Windows lists them: the first file met gives a resource its icon.
+            Array.Sort(folders, StringComparer.OrdinalIgnoreCase)
             Dim totfiles As New List(Of FILE_COPY_DATA)
 
             For i = 1 To folders.Count

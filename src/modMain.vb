@@ -333,6 +333,18 @@ Public Module modMain
         form.ShowDialog(owner)
     End Sub
 
+    ''' <summary>
+    ''' Opens a web address in the default browser; on Unix through xdg-open, as Mono's
+    ''' Process.Start(url) doesn't hand a URL on.
+    ''' </summary>
+    Public Sub OpenUrl(url As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", url)
+        Else
+            Process.Start(url)
+        End If
+    End Sub
+
     Public mainForm As frmMain
     Public loadingForm As frmLoading
 
@@ -512,7 +524,7 @@ Public Module modMain
     ''' back (e.g. SystemColors.ControlText after a red warning), the light one replaces it.
     ''' LightMode leaves the system's colors.
     ''' </summary>
-    Public Sub SetSkinMode(form As Form, mode As SKIN_MODE)
+    Public Sub SetSkinMode(form As Control, mode As SKIN_MODE)
         If mode = SKIN_MODE.LightMode Then Exit Sub
         Dim light As Color = Color.Gainsboro
         Dim controls As New Queue(Of Control)({form})

@@ -97,9 +97,7 @@ Public Class mvCharacter
     End Function
 
     Public Function GetCharacter(category As String) As List(Of CharacterObject)
-        If _importSuccess Then
-            ' A category absent from the file raises KeyNotFoundException here even after a
-            ' successful import.
+        If _importSuccess AndAlso _characters.ContainsKey(category) Then
             Return _characters(category)
         End If
         Return Nothing

@@ -97,4 +97,55 @@ Public Class InitTests
         Assert.Contains("Elder", main.lstCategories.Items.Cast(Of String)())
         Assert.Equal({"MZ_Male_Body_p01"}, main.lstElements.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
     End Sub
+
+    <Fact>
+    Public Sub MVLikeFolderIsAcceptedAndImportedWithItsPrefixTagsAndAuthors()
+        InitializeThroughFrmInit("RPG Maker MV")
+        Dim import As New frmImportMVLike
+        import.Show()
+        import.txtTags.Text = "Heroes, Test"
+        import.txtAuthors.Text = "Me"
+        import.txtFolder.Text = MakeGeneratorFolder("MV")
+        Assert.True(import.btnBeginImport.Enabled)
+        import.btnBeginImport.PerformClick()
+        import.btnClose.PerformClick()
+
+        AssertBodyImported("NI_Male_Body_p01")
+        Dim resource As genResource = generatorDatabase.GetResourceFromKey("NI_Male_Body_p01")
+        Assert.Equal({"Heroes", "Test"}, resource.GetTags())
+        Assert.Equal({"Me"}, resource.GetAuthors())
+        Assert.Equal(2, mainForm.lstElements.Items.Count)
+    End Sub
+
+    ''' <summary>
+    ''' A database of the old generator (data.dat, gradients.png and the pictures beside it) whose
+    ''' parts are Body and Hair: the imported database has those parts, and the main window lists
+    ''' Hair and its resource.
+    ''' </summary>
+    <Fact>
+    Public Sub OldDatabaseImportBringsItsParts()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Dim folder As String = MakeGeneratorFolder("MV")
+        File.Copy(Path.Combine(folder, "TV", "Male", "TV_Body_p01.png"), Path.Combine(folder, "Male_Short_hair.png"))
+        Dim dataFile As String = Path.Combine(folder, "data.dat")
+        File.WriteAllLines(dataFile, {"v0.10", "1", "Character", "TV", "0", "0", "144", "192", "3", "4", "2", "Body", "Hair", "0",
+                                      "1", "Male", "2", "0", "1",
+                                      "2", "Body", "-", "1", "Body", "Hair", "-", "1", "Hair",
+                                      "0",
+                                      "1", "Short", "Old", "Male", "Hair", "False", "0", "1", "hair", "TV", "Hair", "0", "-1"})
+
+        Dim import As New frmImportOldResources
+        import.Show()
+        OpenInFileDialog(dataFile)
+        import.btnSelectFile.PerformClick()
+        import.btnBeginImport.PerformClick()
+        import.btnClose.PerformClick()
+
+        Dim read As New genDatabase
+        read.ReadDatabase()
+        Assert.Equal({"Body", "Hair"}, read.GetPartList())
+        Assert.Equal({"Body", "Hair"}, main.lstParts.Items.Cast(Of String)())
+        main.lstParts.SelectedItem = "Hair"
+        Assert.Equal({"Male_Short"}, main.lstElements.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+    End Sub
 End Class

@@ -134,4 +134,19 @@ Public Class MenuTests
         main.mnuContextExportPictures.PerformClick()
         Assert.Equal("[SV] Battler", selected)
     End Sub
+
+    <Fact>
+    Public Sub AnMVJSONWithoutTheCategoryIsAnImportFailure()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Dim file As String = TempFile(".json")
+        IO.File.WriteAllText(file, "{""identity"": ""CharacterGeneratorSettings"", ""version"": ""1.0"", ""male"": []}")
+        Dim caption As String = Nothing
+        OpenInFileDialog(file)
+        WhenShown(Function(f) f.GetType().Name = "MessageBoxForm", Sub(f)
+                                                                       caption = f.Text
+                                                                       f.Close()
+                                                                   End Sub)
+        main.mnuRMMVJSONImportFemale.PerformClick()
+        Assert.Equal("Import failure", caption)
+    End Sub
 End Class

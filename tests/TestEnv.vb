@@ -126,17 +126,36 @@ Public Module TestEnv
     ''' a test can answer a modal dialog that the code under test opens.
     ''' </summary>
     Public Sub WhenShown(Of T As Form)(action As Action(Of T))
+        WhenShown(Function(f) TypeOf f Is T, Sub(f) action(CType(f, T)))
+    End Sub
+
+    ''' <summary>
+    ''' The same for the first visible form that matches, such as Mono's own dialog forms
+    ''' (MessageBoxForm, and DialogForm of the file dialogs).
+    ''' </summary>
+    Public Sub WhenShown(match As Func(Of Form, Boolean), action As Action(Of Form))
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
-                                       If TypeOf f Is T AndAlso f.Visible Then
+                                       If match(f) AndAlso f.Visible Then
                                            timer.Stop()
-                                           action(CType(f, T))
+                                           action(f)
                                            Exit For
                                        End If
                                    Next
                                End Sub
         timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Types the file's path into the next file dialog that opens and clicks Open, as a user does.
+    ''' </summary>
+    Public Sub OpenInFileDialog(file As String)
+        WhenShown(Function(f) f.GetType().Name = "DialogForm",
+                  Sub(f)
+                      f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                      f.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                  End Sub)
     End Sub
 
     ''' <summary>

@@ -13,8 +13,8 @@ Public Class frmAbout
         Dim cString As New LinkLabel.Link
         ' The click handler opens LinkData, so changing urlSite.Text changes the opened address.
         cString.LinkData = urlSite.Text
-        cString.Length = urlSite.Text.Length
         urlSite.Links.Add(cString)
+        cString.Length = urlSite.Text.Length
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click

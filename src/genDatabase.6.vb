@@ -60,6 +60,8 @@ Partial Public Class genDatabase
 
             Dim filesDealt As Integer = 0
             Dim dirList() As String = GetDirectories(path)
+            ' In name order, as in ImportMZFolder.
+            Array.Sort(dirList, StringComparer.OrdinalIgnoreCase)
             Dim copyFiles As New List(Of FILE_COPY_DATA)
             Dim templateList As List(Of String) = GetTemplateList()
             Dim categoryList As List(Of String) = GetCategoryList()

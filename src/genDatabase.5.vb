@@ -92,7 +92,7 @@ Partial Public Class genDatabase
             Dim tempRandom As New Dictionary(Of String, String)
             Dim partRules As Integer = Val(sr.ReadLine)
             _randomRules = New genRandomizer()
-            _parts = New List(Of String)
+            ClearParts()
 
             For i = 1 To partRules
                 Dim partName As String = sr.ReadLine

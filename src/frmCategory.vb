@@ -407,6 +407,11 @@ Public Class frmCategory
             loadingForm.Close()
             Me.Close()
         Else
+            ' Each writer that did open has emptied its file: it gets the unchanged database back
+            ' and is closed.
+            If str_c IsNot Nothing Then generatorDatabase.SaveCategoryDatabase(str_c)
+            If str_r IsNot Nothing Then generatorDatabase.SaveRandomizerDatabase(str_r)
+            If str_d IsNot Nothing Then generatorDatabase.SaveResourceDatabase(str_d)
             generatorDatabase.ErrorSavingDatabase()
         End If
     End Sub
@@ -430,7 +435,6 @@ Public Class frmCategory
             End If
             ' Stops txtPartName_TextChanged from treating the programmatic fill as user input.
             txtPartName.Tag = "Updating"
-            txtPartName.Enabled = True
             txtPartName.Text = changes_in_parts(index).NewName
             txtPartName.ForeColor = System.Drawing.SystemColors.ControlText
             btnPartNameEdit.Enabled = False
@@ -523,10 +527,12 @@ Public Class frmCategory
             ' would still hold the old value. The Tag guard stops this call from re-entering the
             ' handler.
             lstParts.SetItemCheckState(e.Index, e.NewValue)
-            If e.NewValue = CheckState.Checked Then
-                AddLog(LOG_FILE.Category, "Selecting part " & changes_in_parts(lstParts.SelectedIndex).NewName & " for category " & changes_in_categories(lstCategories.SelectedIndex).NewName)
+            If lstCategories.SelectedIndex = -1 Then
+                ' No category to log; UpdateCategoryParts stores nothing either.
+            ElseIf e.NewValue = CheckState.Checked Then
+                AddLog(LOG_FILE.Category, "Selecting part " & changes_in_parts(e.Index).NewName & " for category " & changes_in_categories(lstCategories.SelectedIndex).NewName)
             ElseIf e.NewValue = CheckState.Unchecked Then
-                AddLog(LOG_FILE.Category, "Deselecting part " & changes_in_parts(lstParts.SelectedIndex).NewName & " for category " & changes_in_categories(lstCategories.SelectedIndex).NewName)
+                AddLog(LOG_FILE.Category, "Deselecting part " & changes_in_parts(e.Index).NewName & " for category " & changes_in_categories(lstCategories.SelectedIndex).NewName)
             End If
             lstParts.Tag = Nothing
             UpdateCategoryParts()

@@ -1291,10 +1291,17 @@ Partial Public Class frmMain
             ' The form is disabled so no command can touch the database while its folders are
             ' being removed.
             Me.Enabled = False
-            ' Database is deleted before Resources. If this call throws, for example because the
-            ' folder is already gone, Resources is not deleted and the restart does not happen.
-            Directory.Delete(GetGeneratorPath() & "Database", True)
-            Directory.Delete(GetGeneratorPath() & "Resources", True)
+            ' Database is deleted before Resources; a folder already gone is skipped. If a delete
+            ' throws, for example on a locked file, the form is enabled again and no restart
+            ' happens.
+            Try
+                If Directory.Exists(GetGeneratorPath() & "Database") Then Directory.Delete(GetGeneratorPath() & "Database", True)
+                If Directory.Exists(GetGeneratorPath() & "Resources") Then Directory.Delete(GetGeneratorPath() & "Resources", True)
+            Catch ex As IOException
+                Me.Enabled = True
+                MessageBox.Show("The database and resources could not be erased entirely: " & ex.Message, "Erasure failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
             ' Restarting reloads the editor from the now-empty folders instead of keeping stale
             ' data in memory.
             Application.Restart()

@@ -423,7 +423,8 @@ Partial Class frmMain
         'mnuManageResources
         '
         Me.mnuManageResources.Name = "mnuManageResources"
-        Me.mnuManageResources.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.R), System.Windows.Forms.Keys)
+        Me.mnuManageResources.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) _
+            Or System.Windows.Forms.Keys.R), System.Windows.Forms.Keys)
         Me.mnuManageResources.Size = New System.Drawing.Size(328, 22)
         Me.mnuManageResources.Text = "&Manually edit resources..."
         '

@@ -128,22 +128,23 @@ Public Class frmRandomizeRules
         Me.parts = New List(Of String)
 
         For i As Integer = 0 To parts.Count - 1
-            Me.parts.Add(parts(i))
-            ' Parts without an entry in the rules dictionary get no row and no RuleChange.
-            If rules.ContainsKey(Me.parts(i)) Then
+            ' Parts without an entry in the rules dictionary get no row, no RuleChange and no
+            ' place in Me.parts.
+            If rules.ContainsKey(parts(i)) Then
+                Me.parts.Add(parts(i))
 
                 ' Initial and new values start equal, so the part counts as changed only after the
                 ' slider moves. Each entry is added in the same step as its list row, so the
                 ' indexes of both match.
                 Dim added_rule As New RuleChange With {
-                    .InitialProbability = rules(Me.parts(i)).FillProbability,
-                    .NewProbability = rules(Me.parts(i)).FillProbability
+                    .InitialProbability = rules(parts(i)).FillProbability,
+                    .NewProbability = rules(parts(i)).FillProbability
                 }
                 changes_in_rules.Add(added_rule)
 
                 Dim tmp_item As ListViewItem = New ListViewItem(parts(i))
                 ' Shown as a percentage, for example 35 becomes "35 %".
-                tmp_item.SubItems.Add(rules(Me.parts(i)).FillProbability.ToString & " %")
+                tmp_item.SubItems.Add(rules(parts(i)).FillProbability.ToString & " %")
                 lstPartsData.Items.Add(tmp_item)
             End If
         Next
@@ -257,14 +258,12 @@ Public Class frmRandomizeRules
             ' Test if the file is a valid set file
             Dim ch As New genCharacter()
             If ch.IsSetFile(file.FileName) Then
-                ' A newly loaded set starts with every part fixed. Initial and new parts are both
-                ' reset, so only a changed path marks it as a pending change.
+                ' A newly loaded set starts with every part fixed. Initial parts stay the stored
+                ' ones, so loading the stored set again with other fixed parts is a pending change.
                 changes_in_set.NewPath = file.FileName
                 complete_set_parts = ch.ReadPartsFromSet(file.FileName)
-                changes_in_set.InitialParts = New List(Of String)
                 changes_in_set.NewParts = New List(Of String)
                 For Each part_key As String In complete_set_parts
-                    changes_in_set.InitialParts.Add(part_key)
                     changes_in_set.NewParts.Add(part_key)
                 Next
             Else
@@ -296,7 +295,7 @@ Public Class frmRandomizeRules
 
             ' Then the randomization parts
             For i As Integer = 0 To parts.Count - 1
-                ' Every stored part gets its new probability, even if it was not changed.
+                ' Every part with a row gets its new probability, even if it was not changed.
                 generatorDatabase.AddPartToRules(parts(i), changes_in_rules(i).NewProbability)
             Next
 
@@ -312,24 +311,21 @@ Public Class frmRandomizeRules
     Private Sub lstSetParts_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles lstSetParts.ItemCheck
 
         If (lstSetParts.Tag Is Nothing) And (e.Index > -1) Then
-            If lstPartsData.SelectedIndices.Count > 0 Then
-                Dim selected_index As Integer = lstPartsData.SelectedIndices(0)
-                lstSetParts.Tag = "Updating"
-                lstSetParts.SetItemCheckState(e.Index, e.NewValue)
-                lstSetParts.Tag = Nothing
+            lstSetParts.Tag = "Updating"
+            lstSetParts.SetItemCheckState(e.Index, e.NewValue)
+            lstSetParts.Tag = Nothing
 
-                If lstSetParts.CheckedIndices.Contains(e.Index) Then
-                    If Not changes_in_set.NewParts.Contains(complete_set_parts(e.Index)) Then
-                        changes_in_set.NewParts.Add(complete_set_parts(e.Index))
-                    End If
-                Else
-                    If changes_in_set.NewParts.Contains(complete_set_parts(e.Index)) Then
-                        changes_in_set.NewParts.Remove(complete_set_parts(e.Index))
-                    End If
+            If lstSetParts.CheckedIndices.Contains(e.Index) Then
+                If Not changes_in_set.NewParts.Contains(complete_set_parts(e.Index)) Then
+                    changes_in_set.NewParts.Add(complete_set_parts(e.Index))
                 End If
-
-                CheckChanges()
+            Else
+                If changes_in_set.NewParts.Contains(complete_set_parts(e.Index)) Then
+                    changes_in_set.NewParts.Remove(complete_set_parts(e.Index))
+                End If
             End If
+
+            CheckChanges()
         End If
 
     End Sub

@@ -2165,6 +2165,10 @@ Public Class frmResources
 
                     ' Copy the image or check if the resource only will contain files without pictures
                     Dim files_removed As Integer = 0
+                    ' Pictures are first written or moved under their new name plus ".tmp", and
+                    ' take their new name once every file is done, so two files that swap names
+                    ' never meet.
+                    Dim placed_files As New List(Of String)
                     For Each change_file As FileChange In change.NewFiles
                         If change_file.HasBeenDeleted Or change_file.NewLayer = "" Then
                             ' Delete links to removed files
@@ -2193,7 +2197,8 @@ Public Class frmResources
                                 ' file behind.
                                 Dim old_path As String = GetResourceFolder() & change_file.InitialName
                                 SafeDelete(old_path)
-                                change_file.NewImage.Save((GetResourceFolder() & change_file.NewName).Replace("\", IO.Path.DirectorySeparatorChar))
+                                change_file.NewImage.Save((GetResourceFolder() & change_file.NewName & ".tmp").Replace("\", IO.Path.DirectorySeparatorChar))
+                                placed_files.Add(change_file.NewName)
                             Else
                                 ' The name is surely different because resource change and file change are enabled as long as the pics are here
                                 Dim old_path As String = GetResourceFolder() & change_file.InitialName
@@ -2203,10 +2208,14 @@ Public Class frmResources
                                 ' already on disk.
                                 Dim new_path As String = GetResourceFolder() & change_file.NewName
                                 If old_path <> new_path Then
-                                    File.Move(old_path, new_path)
+                                    File.Move(old_path, new_path & ".tmp")
+                                    placed_files.Add(change_file.NewName)
                                 End If
                             End If
                         End If
+                    Next
+                    For Each placed_file As String In placed_files
+                        File.Move(GetResourceFolder() & placed_file & ".tmp", GetResourceFolder() & placed_file)
                     Next
 
                     ' If all files have been removed, no need to save this resource. Can't display it if there is no file.
@@ -2339,7 +2348,7 @@ Public Class frmResources
 
             ' UI Update
             RefreshFileList("lsvFileList_DragDrop")
-            lsvFileList.Items(resource_change.NewFiles.Count - 1).Selected = True
+            If resource_change.NewFiles.Count > 0 Then lsvFileList.Items(resource_change.NewFiles.Count - 1).Selected = True
             is_setup_gui = False
 
             ' Warnings check
@@ -2351,15 +2360,16 @@ Public Class frmResources
         ' All four corners must be exactly opaque white (255,255,255 with alpha 255); a single
         ' transparent or near-white corner means a regular picture. For a 1x1 image, all four
         ' checks read the same pixel.
-        Dim bmp As New Bitmap(img)
-        If bmp.GetPixel(0, 0) = Color.FromArgb(255, 255, 255) And _
-            bmp.GetPixel(bmp.Width - 1, 0) = Color.FromArgb(255, 255, 255) And _
-            bmp.GetPixel(0, bmp.Height - 1) = Color.FromArgb(255, 255, 255) And _
-            bmp.GetPixel(bmp.Width - 1, bmp.Height - 1) = Color.FromArgb(255, 255, 255) Then
-            Return True
-        Else
-            Return False
-        End If
+        Using bmp As New Bitmap(img)
+            If bmp.GetPixel(0, 0) = Color.FromArgb(255, 255, 255) And _
+                bmp.GetPixel(bmp.Width - 1, 0) = Color.FromArgb(255, 255, 255) And _
+                bmp.GetPixel(0, bmp.Height - 1) = Color.FromArgb(255, 255, 255) And _
+                bmp.GetPixel(bmp.Width - 1, bmp.Height - 1) = Color.FromArgb(255, 255, 255) Then
+                Return True
+            Else
+                Return False
+            End If
+        End Using
     End Function
 
     Private Sub timTrick_Tick(sender As Object, e As EventArgs) Handles timTrick.Tick
@@ -2382,9 +2392,18 @@ Public Class frmResources
             new_change.IsNew = True
             new_change.HasBeenDeleted = False
             new_change.InitialName = "New resource " & (changes_in_resources.Count + 1).ToString
-            ' Cloned file names still carry the source's TimeKey; GenerateNewFileName uses the new
-            ' one only when a file is renamed.
+            ' Cloned file names still carry the source's TimeKey, so each file becomes a new file
+            ' named with the new one and holding a copy of its picture: Apply then never moves,
+            ' overwrites or deletes the source's pictures.
             new_change.TimeKey = (DateTime.Now.Ticks.ToString("X")).ToLower() & "-" & (changes_in_resources.Count + 1).ToString
+            For i As Integer = 0 To new_change.NewFiles.Count - 1
+                Dim file_change As FileChange = new_change.NewFiles(i)
+                If file_change.NewImage Is Nothing And Not file_change.IsNew Then file_change.NewImage = LoadImage(GetResourceFolder() & file_change.InitialName)
+                file_change.IsNew = True
+                file_change.InitialName = GenerateNewFileName(new_change, file_change)
+                file_change.NewName = file_change.InitialName
+                new_change.NewFiles(i) = file_change
+            Next
             new_change.NewName = new_change.InitialName
             new_change.NewHasIcon = False
             new_change.NewIcon = Nothing

@@ -789,7 +789,7 @@ Public Class frmTemplates
             ' A blank key is replaced with a generated one in the stored entry and the combo,
             ' while the textbox stays blank.
             If new_key = "" Then
-                new_key = GetAvailableTemplateKey()
+                new_key = GetAvailableTemplateKey(current_template.NewKey)
             End If
             If Not new_key = current_template.NewKey Then
                 Dim pos As Integer = txtKey.SelectionStart
@@ -1107,9 +1107,10 @@ Public Class frmTemplates
     ''' <summary>
     ''' Collects both loaded and edited keys, including those of removed templates, so a generated
     ''' key never matches a key a loaded template still holds. Example: TPL1 renamed to TPL5 plus
-    ''' TPL2 gives the list TPL1, TPL5, TPL2, so the result is TPL3.
+    ''' TPL2 gives the list TPL1, TPL5, TPL2, so the result is TPL3. own_key, the key that the
+    ''' edited template holds, counts as free, so a blank key box keeps the key generated before.
     ''' </summary>
-    Private Function GetAvailableTemplateKey() As String
+    Private Function GetAvailableTemplateKey(Optional own_key As String = "") As String
         'Get a list of existing keys and anticipate on deletions
         Dim key_list As New List(Of String)
         For Each t In changes_in_templates
@@ -1127,7 +1128,7 @@ Public Class frmTemplates
         Do
             generated_key = "TPL" + i.ToString
             i += 1
-        Loop While key_list.Contains(generated_key)
+        Loop While key_list.Contains(generated_key) And generated_key <> own_key
 
         Return generated_key
     End Function
@@ -1335,6 +1336,7 @@ Public Class frmTemplates
 
             lstDrawingOrder.SelectedIndex = l_index - 1
             btnLayerUp.Enabled = lstDrawingOrder.SelectedIndex > 0
+            btnLayerDown.Enabled = True
 
 
             is_changing_layer = False
@@ -1368,6 +1370,7 @@ Public Class frmTemplates
 
             lstDrawingOrder.SelectedIndex = l_index + 1
             btnLayerDown.Enabled = lstDrawingOrder.SelectedIndex < lstDrawingOrder.Items.Count - 1
+            btnLayerUp.Enabled = True
 
             is_changing_layer = False
             RefreshWarnings()
@@ -1510,6 +1513,7 @@ Public Class frmTemplates
             ' The canvas bitmap keeps the size it was created with, so it is rebuilt to match the
             ' resized picture box.
             Dim canvas_template As New Bitmap(picTemplateProperties.Width, picTemplateProperties.Height)
+            picTemplateProperties.Image.Dispose()
             picTemplateProperties.Image = canvas_template
             RefreshGUI("frmTemplates.frmTemplates_ResizeEnd")
         End If
@@ -1521,9 +1525,11 @@ Public Class frmTemplates
         ' 0x112 is WM_SYSCOMMAND, and F030 and F120 are SC_MAXIMIZE and SC_RESTORE. Maximizing and
         ' restoring do not raise ResizeEnd, so the canvas is rebuilt here.
         If m.Msg = &H112 Then
-            ' ToString("X") gives uppercase hex without leading zeros, matching these literals.
-            If m.WParam.ToString("X") = "F030" Or m.WParam.ToString("X") = "F120" Then
+            ' The system uses the low four bits of the command (a title bar double-click sends
+            ' F032), so they are masked off.
+            If (m.WParam.ToInt32() And &HFFF0) = &HF030 Or (m.WParam.ToInt32() And &HFFF0) = &HF120 Then
                 Dim canvas_template As New Bitmap(picTemplateProperties.Width, picTemplateProperties.Height)
+                If Not picTemplateProperties.Image Is Nothing Then picTemplateProperties.Image.Dispose()
                 picTemplateProperties.Image = canvas_template
                 RefreshGUI("frmTemplates.WndProc")
             End If

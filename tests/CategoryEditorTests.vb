@@ -30,4 +30,48 @@ Public Class CategoryEditorTests
         Next
         Assert.False(form.Visible)
     End Sub
+
+    ''' <summary>
+    ''' A part added to the empty Custom database is ticked while there is no category: nothing
+    ''' is stored for it, and the editor goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub APartTickedWithNoCategoryIsNoChange()
+        InitializeThroughFrmInit("Custom")
+        Dim form As New frmCategory
+        form.Show()
+        form.btnNewPart.PerformClick()
+        form.lstParts.SetItemChecked(0, True)
+        Assert.True(form.btnApply.Visible)
+        form.btnApply.PerformClick()
+        Dim saved As New genDatabase
+        saved.ReadCategoryDatabase()
+        Assert.Empty(saved.GetCategoryList())
+    End Sub
+
+    ''' <summary>
+    ''' While randomizer.dat is open elsewhere, Apply saves nothing, and category.dat and
+    ''' resources.dat keep what they held.
+    ''' </summary>
+    <Fact>
+    Public Sub ApplyWithALockedDatabaseFileKeepsTheOtherFiles()
+        OpenMainFormWithResources()
+        Dim form As New frmCategory
+        form.Show()
+        form.lstParts.SelectedIndex = 0
+        form.btnPartDown.PerformClick()
+        Dim caption As String = Nothing
+        WhenShown(Function(f) f.GetType().Name = "MessageBoxForm", Sub(f)
+                                                                       caption = f.Text
+                                                                       f.Close()
+                                                                   End Sub)
+        Using New FileStream(GetDatabaseFolder() & "randomizer.dat", FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            form.btnApply.PerformClick()
+        End Using
+        Assert.Equal("Database cannot be saved", caption)
+        Dim saved As New genDatabase
+        saved.ReadDatabase()
+        Assert.Equal({"Male", "Female", "Kid"}, saved.GetCategoryList())
+        Assert.Equal(2, saved.GetResourceCount())
+    End Sub
 End Class

@@ -107,6 +107,7 @@ Public Class frmExportPicture
                 End If
                 Dim sBrush As New SolidBrush(col)
                 g.FillRectangle(sBrush, New Rectangle((j - 1) * template_width, (i - 1) * template_height, template_width, template_height))
+                sBrush.Dispose()
             Next
         Next
         g.Dispose()
@@ -121,11 +122,13 @@ Public Class frmExportPicture
     End Sub
     Private Sub RefreshPicture()
         ' Draw template on top
+        If exported_picture IsNot Nothing Then exported_picture.Dispose()
         exported_picture = New Bitmap(total_width, total_height)
         Dim g As Graphics = Graphics.FromImage(exported_picture)
         ' -- background
         If Not background_pics(tkey) Is Nothing Then
-            g.DrawImage(background_pics(tkey), New Point(0, 0))
+            ' Drawn at its pixel size, whatever resolution the file stores.
+            g.DrawImage(background_pics(tkey), 0, 0, total_width, total_height)
         End If
         ' --- Clear space
         Dim sourcerect As Rectangle = New Rectangle(0, 0, template_width, template_height)
@@ -149,7 +152,9 @@ Public Class frmExportPicture
         g.DrawImage(exported_picture, New Point(0, 0))
         g.Dispose()
 
+        Dim old_export As Image = picExport.Image
         picExport.Image = fake_export
+        If old_export IsNot Nothing Then old_export.Dispose()
     End Sub
 
     Private Sub picExport_MouseClick(sender As Object, e As MouseEventArgs) Handles picExport.MouseClick
@@ -161,6 +166,7 @@ Public Class frmExportPicture
     End Sub
 
     Private Sub btnLoadImage_Click(sender As Object, e As EventArgs) Handles btnLoadImage.Click
+        If tkey Is Nothing Then Return
         Dim openFileDialog1 As New OpenFileDialog()
 
         openFileDialog1.CheckFileExists = True
@@ -227,6 +233,7 @@ Public Class frmExportPicture
             Dim bmpBytes(Math.Abs(bmpData.Stride) * bmpData.Height - 1) As Byte
             Runtime.InteropServices.Marshal.Copy(bmpData.Scan0, bmpBytes, 0, bmpBytes.Length)
             bmp.UnlockBits(bmpData)
+            bmp.Dispose()
 
             Dim curX As Integer = 1
             Dim curY As Integer = 1
@@ -301,6 +308,7 @@ Public Class frmExportPicture
     End Sub
 
     Private Sub btnExport_Click(sender As Object, e As EventArgs) Handles btnExport.Click
+        If tkey Is Nothing Then Return
         Dim filedialog = New SaveFileDialog
         ' Suggesting the loaded file's name lets the export replace it, after the overwrite
         ' prompt.
@@ -330,7 +338,7 @@ Public Class frmExportPicture
     End Sub
 
     Private Sub chkAutomatic_CheckedChanged(sender As Object, e As EventArgs) Handles chkAutomatic.CheckedChanged
-        If is_setup_gui Then Return
+        If is_setup_gui Or tkey Is Nothing Then Return
         If chkAutomatic.Checked Then
             CalculatesFreeTile()
             RefreshPicture()
@@ -343,7 +351,7 @@ Public Class frmExportPicture
     End Sub
 
     Private Sub chkEraseBehind_CheckedChanged(sender As Object, e As EventArgs) Handles chkEraseBehind.CheckedChanged
-        If is_setup_gui Then Return
+        If is_setup_gui Or tkey Is Nothing Then Return
 
         If chkAutomatic.Checked And chkEraseBehind.Checked Then
             If load_warning Then

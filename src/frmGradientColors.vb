@@ -36,6 +36,9 @@ Public Class frmGradientColors
         Dim InitialCategory As String
         Dim NewCategory As String
 
+        Dim InitialIndex As Integer
+        Dim NewIndex As Integer
+
         Dim CurrentGradientColor As genGradientColor
     End Structure
 
@@ -124,6 +127,8 @@ Public Class frmGradientColors
                 .NewCategory = ngrad.GetCategory(),
                 .InitialColorString = ngrad.GetColorString(),
                 .NewColorString = ngrad.GetColorString(),
+                .InitialIndex = ncounter,
+                .NewIndex = ncounter,
                 .CurrentGradientColor = ngrad.CloneDeep()
             }
             changes_in_gradients.Add(cur_grad)
@@ -389,9 +394,9 @@ Public Class frmGradientColors
         changes_in_categories.Insert(index, cur)
 
         If cur.HasBeenDeleted Then
-            lstGradientCategories.Items(lstGradientCategories.SelectedIndex) = "{Removed} " + txtCategoryName.Text
+            lstGradientCategories.Items(lstGradientCategories.SelectedIndex) = "{Removed} " + cur.NewName
         Else
-            lstGradientCategories.Items(lstGradientCategories.SelectedIndex) = txtCategoryName.Text
+            lstGradientCategories.Items(lstGradientCategories.SelectedIndex) = cur.NewName
         End If
 
         lstGradientCategories.SelectedIndex = index
@@ -542,6 +547,7 @@ Public Class frmGradientColors
             ElseIf cur.HasBeenDeleted And Not cur.IsNew Then
                 has_modified_categ = True
             Else
+                If cur.InitialIndex <> cur.NewIndex Then has_modified_categ = True
                 If cur.InitialName <> cur.NewName Then has_modified_categ = True
                 If cur.InitialCategory <> cur.NewCategory Then has_modified_categ = True
                 If cur.InitialColorString <> cur.NewColorString Then has_modified_categ = True
@@ -881,6 +887,7 @@ Public Class frmGradientColors
                 MessageBox.Show("Please import a gradient file picture. It should be a 256 pixels wide picture, with 4-pixels high gradients.",
                                 "Wrong picture format", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
+            newimg.Dispose()
         Catch ex As Exception
             MessageBox.Show("The selected file is not a picture file.",
                             "Wrong file format", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -1104,11 +1111,15 @@ Public Class frmGradientColors
             Dim index As Integer = lstGradientColors.SelectedIndices(0)
             Dim cur As GradientChanges = changes_in_gradients(index)
             Dim cur_prev As GradientChanges = changes_in_gradients(index - 1)
+            cur.NewIndex = index - 1
+            cur_prev.NewIndex = index
 
             changes_in_gradients.RemoveAt(index)
             changes_in_gradients.Insert(index - 1, cur)
             changes_in_gradients.RemoveAt(index)
             changes_in_gradients.Insert(index, cur_prev)
+            imlGradients.Images(index - 1) = cur.CurrentGradientColor.GetIcon16()
+            imlGradients.Images(index) = cur_prev.CurrentGradientColor.GetIcon16()
 
             ' The moved item is now at index - 1, and Up stays enabled only if that row is below
             ' the first one.
@@ -1131,11 +1142,15 @@ Public Class frmGradientColors
             Dim index As Integer = lstGradientColors.SelectedIndices(0)
             Dim cur As GradientChanges = changes_in_gradients(index)
             Dim cur_next As GradientChanges = changes_in_gradients(index + 1)
+            cur.NewIndex = index + 1
+            cur_next.NewIndex = index
 
             changes_in_gradients.RemoveAt(index)
             changes_in_gradients.Insert(index + 1, cur)
             changes_in_gradients.RemoveAt(index)
             changes_in_gradients.Insert(index, cur_next)
+            imlGradients.Images(index + 1) = cur.CurrentGradientColor.GetIcon16()
+            imlGradients.Images(index) = cur_next.CurrentGradientColor.GetIcon16()
 
             btnGradientUp.Enabled = True
             ' Down stays enabled only if the new position, index + 1, is before the last row.
@@ -1426,6 +1441,8 @@ Public Class frmGradientColors
         End If
 
         Dim cur As GradientChanges = changes_in_gradients(cur_gindex)
+        ' A slider already at that position is kept, since sliders are told apart by their X.
+        If cur.CurrentGradientColor.GetGeneratedData().Exists(Function(d) d.X = ncolor) Then Return
         Dim n_grad_data As genGradientColor.GRADIENT_GENERATION_DATA
         n_grad_data.X = CByte(ncolor)
         ' The new slider takes the colour already shown at that point, so adding it leaves the
@@ -1491,7 +1508,7 @@ Public Class frmGradientColors
         loadingForm = New frmLoading
 
         ' Both files are opened before the database is touched. If either fails, nothing below
-        ' runs and only the error is reported.
+        ' runs: the one that opened gets the unchanged database back and the error is reported.
         Dim maskcolorsWriter As StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() + "maskcolors.dat")
         Dim gradientWriter As StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() + "gradient.dat")
 
@@ -1569,6 +1586,9 @@ Public Class frmGradientColors
 
             Me.Close()
         Else
+            ' Opening a file emptied it, so it gets the unchanged database back.
+            If maskcolorsWriter IsNot Nothing Then generatorDatabase.SaveMaskcolorsDatabase(maskcolorsWriter)
+            If gradientWriter IsNot Nothing Then generatorDatabase.SaveGradientDatabase(gradientWriter)
             generatorDatabase.ErrorSavingDatabase()
         End If
     End Sub

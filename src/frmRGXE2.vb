@@ -199,7 +199,9 @@ Public Class frmRGXE2
             btnExportSelectNone.Enabled = True
             btnExport.Enabled = True
         Else
-            If Not picExportIcon.Image Is Nothing Then picExportIcon.Image.Dispose()
+            Dim old_icon As Image = picExportIcon.Image
+            picExportIcon.Image = Nothing
+            If Not old_icon Is Nothing Then old_icon.Dispose()
             lblExportResourceData.Text = ""
             btnExportSelectAll.Enabled = False
             btnExportSelectNone.Enabled = False
@@ -601,9 +603,14 @@ Public Class frmRGXE2
             list_imported_resources = New List(Of String)
             list_imported_resources_enhanced = New List(Of Boolean)
             list_conflict_resources = New List(Of String)
+            is_setup_gui = True
+            chkImportResources.Items.Clear()
+            chkImportConflictResources.Items.Clear()
+            is_setup_gui = False
+            btnImport.Enabled = False
 
             'Load RXGE2 or error depending on the file extension
-            Dim ext As String = Path.GetExtension(fileDialog.FileName)
+            Dim ext As String = Path.GetExtension(fileDialog.FileName).ToLower()
             Select Case ext
 
                 Case ".rxge2"
@@ -710,6 +717,9 @@ Public Class frmRGXE2
             End If
 
         Else
+            ' Opening a file emptied it, so it gets the unchanged database back.
+            If Not templateStream Is Nothing Then generatorDatabase.SaveTemplateDatabase(templateStream)
+            If Not resourceStream Is Nothing Then generatorDatabase.SaveResourceDatabase(resourceStream)
             generatorDatabase.ErrorSavingDatabase()
         End If
 
@@ -943,7 +953,11 @@ Public Class frmRGXE2
         If Not is_setup_gui Then
             Dim resource As genResource = imported_resources.resources(list_conflict_resources(chkImportConflictResources.SelectedIndex))
             Dim icon_key As String = resource.GetKey & "|" & resource.GetTimeKey & "|icon"
-            picImportIcon.Image = GetImageFromBytes(imported_resources.resource_files(icon_key))
+            If imported_resources.resource_files.ContainsKey(icon_key) Then
+                picImportIcon.Image = GetImageFromBytes(imported_resources.resource_files(icon_key))
+            Else
+                picImportIcon.Image = My.Resources.MissingIcon
+            End If
         End If
     End Sub
 

@@ -158,6 +158,7 @@ Public Class frmExportPicture
     End Sub
 
     Private Sub picExport_MouseClick(sender As Object, e As MouseEventArgs) Handles picExport.MouseClick
+        If tkey Is Nothing Then Return
         ' "/" is floating division and Int floors it, giving 1-based tiles. Example: width 48, X =
         ' 100 gives 2.08, then 2, so tileX = 3.
         tileX = Int(e.X / template_width) + 1

@@ -4,8 +4,8 @@
 Public Class ExportPictureTests
 
     ''' <summary>
-    ''' A database without templates opens the export on no template: the options and the buttons
-    ''' leave the form open and throw nothing.
+    ''' A database without templates opens the export on no template: the options, a click on the
+    ''' picture and the buttons leave the form open and throw nothing.
     ''' </summary>
     <Fact>
     Public Sub OptionsAndButtonsWithoutATemplateLeaveTheFormOpen()
@@ -15,12 +15,13 @@ Public Class ExportPictureTests
                                            For Each click As Action In {Sub() f.chkEraseBehind.Checked = False,
                                                                         Sub() f.chkAutomatic.Checked = False,
                                                                         Sub() f.chkAutomatic.Checked = True,
+                                                                        Sub() RaiseMouse(f.picExport, "OnMouseClick", MouseButtons.Left, 10, 10),
                                                                         Sub() f.btnExport.PerformClick(),
                                                                         Sub() f.btnLoadImage.PerformClick()}
                                                Try
                                                    click()
                                                Catch ex As Exception
-                                                   failures.Add(ex.GetType().Name & " " & ex.StackTrace.Split({vbLf}, StringSplitOptions.None)(0))
+                                                   failures.Add(ex.GetType().Name & ": " & ex.Message)
                                                End Try
                                            Next
                                            f.Close()

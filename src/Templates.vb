@@ -314,14 +314,17 @@ Public Class genResource
 
     Private Function GetNextSubFileNewCounter(tkey As String) As Integer
 
-        ' Counts every file of the template, including mask-type entries. The number is based on
-        ' that count, not on the highest number already used.
+        ' Counts every file of the template, including mask-type entries, then skips any number
+        ' that a file of the template still uses, since a removed file lowers the count.
         GetNextSubFileNewCounter = 1
         For Each fi In _files
             If fi.TemplateKey = tkey Then
                 GetNextSubFileNewCounter += 1
             End If
         Next
+        Do While _files.Exists(Function(fi) fi.TemplateKey = tkey And fi.Name.EndsWith("_pic" & GetNextSubFileNewCounter.ToString & ".png"))
+            GetNextSubFileNewCounter += 1
+        Loop
 
     End Function
 

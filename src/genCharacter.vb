@@ -642,7 +642,7 @@ Public Class genCharacter
                     End If
                 Next
 
-                If parts.Contains(resource.GetPart) = False Then parts.Add(resource.GetPart)
+                If resource IsNot Nothing AndAlso parts.Contains(resource.GetPart) = False Then parts.Add(resource.GetPart)
             Next
         End Using
 

@@ -379,6 +379,7 @@ Partial Public Class genDatabase
             srcbuff(i + 1) = newcolor.G
             srcbuff(i + 2) = newcolor.R
         Next
+        gradbmp.Dispose()
 
         ' dstbmp has the same width and height as srcbmp, so the buffer copied in below fits its
         ' locked area byte for byte.
@@ -387,6 +388,7 @@ Partial Public Class genDatabase
         Dim dstdata As System.Drawing.Imaging.BitmapData = dstbmp.LockBits(dstrect, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppArgb)
         Marshal.Copy(srcbuff, 0, dstdata.Scan0, srcbuff.Length)
         dstbmp.UnlockBits(dstdata)
+        srcbmp.Dispose()
 
         Return dstbmp
     End Function
@@ -406,6 +408,7 @@ Partial Public Class genDatabase
         Dim maskbuff As Byte() = New Byte(Math.Abs(maskdata.Stride) * maskdata.Height - 1) {}
         Marshal.Copy(maskdata.Scan0, maskbuff, 0, maskbuff.Length)
         maskbmp.UnlockBits(maskdata)
+        maskbmp.Dispose()
 
         ' Matching is done against the mask buffer, which is never changed. So srcbuff can be
         ' recolored in place without one mask's output being picked up by the next mask.
@@ -439,6 +442,7 @@ Partial Public Class genDatabase
                         End If
                     End If
                 Next
+                gradbmp.Dispose()
             End If
         Next
 
@@ -447,6 +451,7 @@ Partial Public Class genDatabase
         Dim dstdata As Imaging.BitmapData = dstbmp.LockBits(dstrect, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppArgb)
         Marshal.Copy(srcbuff, 0, dstdata.Scan0, srcbuff.Length)
         dstbmp.UnlockBits(dstdata)
+        srcbmp.Dispose()
 
         Return dstbmp
     End Function

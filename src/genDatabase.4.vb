@@ -85,7 +85,7 @@ Partial Public Class genDatabase
 
                 thasData = True
 
-                t_g.DrawImage(tAlteredPic, New Rectangle(tdx + tOffset.X, tdy + tOffset.Y, tAlteredPic.Width, tAlteredPic.Height), New Rectangle(0, 0, template.GetWidth(), template.GetHeight()), GraphicsUnit.Pixel)
+                t_g.DrawImage(tAlteredPic, New Rectangle(tdx + tOffset.X, tdy + tOffset.Y, tAlteredPic.Width, tAlteredPic.Height), New Rectangle(0, 0, tAlteredPic.Width, tAlteredPic.Height), GraphicsUnit.Pixel)
 
                 tAlteredPic = Nothing
             End If
@@ -149,6 +149,8 @@ Partial Public Class genDatabase
             Next i
         Next
 
+        t_g.Dispose()
+
         If thasData = True Then
             Return t_pic
         Else
@@ -191,6 +193,7 @@ Partial Public Class genDatabase
             ' Every key from GetTemplateList must be present in layers, or the lookup throws.
             Dim tPic As Image = GetTemplatePictureFromLayers(t, layers(tKey))
             If tPic IsNot Nothing Then t_g.DrawImage(tPic, t.GetRectangle(), New Rectangle(0, 0, t.GetWidth(), t.GetHeight()), GraphicsUnit.Pixel)
+            If tPic IsNot Nothing Then tPic.Dispose()
         Next
 
         t_g.Dispose()

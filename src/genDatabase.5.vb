@@ -234,10 +234,11 @@ Partial Public Class genDatabase
         End Using
 
 
-        ' The progress bar maximum is the number of copies. DoEvents lets the form repaint before
-        ' the copy starts.
+        ' The progress bar maximum is the number of copies, and it starts from zero again for a
+        ' second import. DoEvents lets the form repaint before the copy starts.
         pbar.Minimum = 0
         pbar.Maximum = copylist.Count
+        pbar.Value = 0
         Application.DoEvents()
         Call ParallelFileCopy(copylist, pbar)
 

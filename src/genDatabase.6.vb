@@ -189,9 +189,10 @@ Partial Public Class genDatabase
                                         If Not resourcesDealt.Contains(resourcePrefix) Then
                                             ' The second identifier is the current tick count in
                                             ' lowercase hex, a dash, then the resource count plus
-                                            ' one. For example, ticks 0x1F with 41 resources give
-                                            ' "1f-42".
-                                            Dim resource_prefix As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + 1).ToString
+                                            ' the count of keys dealt with in this run, plus one.
+                                            ' For example, ticks 0x1F with 41 resources and none
+                                            ' dealt with give "1f-42".
+                                            Dim resource_prefix As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + resourcesDealt.Count + 1).ToString
 
                                             resourcesDealt.Add(resourcePrefix)
                                             _resources.Add(resourcePrefix, New genResource(resourcePrefix, resource_prefix))
@@ -420,7 +421,7 @@ Partial Public Class genDatabase
                                     End If
 
                                     If Not resourcesDealt.Contains(resourcePrefix) Then
-                                        Dim resource_prefix As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + 1).ToString
+                                        Dim resource_prefix As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + resourcesDealt.Count + 1).ToString
 
                                         resourcesDealt.Add(resourcePrefix)
                                         _resources.Add(resourcePrefix, New genResource(resourcePrefix, resource_prefix))
@@ -544,6 +545,7 @@ Partial Public Class genDatabase
                 pbar.Value = pbar.Maximum
             End If
         Else
+            If gradWriter IsNot Nothing Then gradWriter.Close()
             generatorDatabase.ErrorSavingDatabase()
         End If
 

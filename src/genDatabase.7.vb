@@ -150,10 +150,12 @@ Partial Public Class genDatabase
                                     ' files for the same key are added to that resource.
                                     If Not prevResources.Contains(mid) Then
                                         ' The ID is the current tick count in lowercase hex plus
-                                        ' the resource count plus one. With 41 resources the
-                                        ' suffix is -42, which separates resources created within
-                                        ' the same tick.
-                                        Dim rsID As String = DateTime.Now().Ticks.ToString("X").ToLower & "-" & (_resources.Count + 1).ToString
+                                        ' the resource count and the count of keys created in this
+                                        ' run, plus one. With 41 resources and none created yet the
+                                        ' suffix is -42. It grows with each key even when a
+                                        ' re-import deletes one first, which separates resources
+                                        ' created within the same tick.
+                                        Dim rsID As String = DateTime.Now().Ticks.ToString("X").ToLower & "-" & (_resources.Count + prevResources.Count + 1).ToString
                                         prevResources.Add(mid)
                                         _resources.Add(mid, New genResource(mid, rsID))
                                         _resources(mid).AddCategory(catName)
@@ -285,6 +287,7 @@ Partial Public Class genDatabase
 
             If usepbar Then pbar.Value = pbar.Maximum
         Else
+            If rwrGrad IsNot Nothing Then rwrGrad.Close()
             generatorDatabase.ErrorSavingDatabase()
         End If
     End Sub
@@ -469,6 +472,8 @@ Partial Public Class genDatabase
         For j = 0 To bmpg.Height - 1 Step 4
             gl.Add(New genGradientColor(bmpg, j))
         Next
+        bmpg.Dispose()
+        fimg.Dispose()
 
         Return gl
 

@@ -81,9 +81,10 @@ Partial Public Class genDatabase
                 ' For example, category "Hair" and name "Long" become "OR_Hair_Long".
                 res_name = "OR_" & cat & "_" & res_name
 
-                ' The key is the current tick count in lowercase hex plus the database's resource
-                ' count plus one. For example, 255 ticks with 3 resources gives "ff-4".
-                key = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + 1).ToString
+                ' The key is the current tick count in lowercase hex plus the count of the
+                ' database's resources and of those read before this one, plus one. For example,
+                ' 255 ticks with 3 resources and none read yet gives "ff-4".
+                key = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + data.resources.Count + 1).ToString
                 Dim resource As New genResource(res_name, key)
                 If has_icon Then resource.AddIcon()
                 ' This is the prefix for keys in resource_files, for example

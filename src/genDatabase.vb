@@ -62,7 +62,7 @@ Partial Public Class genDatabase
         Dim randWriter = GetSafeStreamWriter(GetDatabaseFolder() & "randomizer.dat")
 
         ' All five writers must open before any file is written. If one is Nothing, none of the
-        ' five is saved and ErrorSavingDatabase runs instead.
+        ' five is saved, those that opened are closed and ErrorSavingDatabase runs instead.
         If catWriter IsNot Nothing And tempWriter IsNot Nothing And maskWriter IsNot Nothing And gradWriter IsNot Nothing And randWriter IsNot Nothing Then
             SaveCategoryDatabase(catWriter)
             SaveTemplateDatabase(tempWriter)
@@ -70,6 +70,9 @@ Partial Public Class genDatabase
             SaveGradientDatabase(gradWriter)
             SaveRandomizerDatabase(randWriter)
         Else
+            For Each writer In {catWriter, tempWriter, maskWriter, gradWriter, randWriter}
+                If writer IsNot Nothing Then writer.Close()
+            Next
             ErrorSavingDatabase()
         End If
     End Sub

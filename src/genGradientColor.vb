@@ -115,6 +115,9 @@ Public Class genGradientColor
                         Next
                     End If
                     For i = 0 To _gdata.Count - 2
+                        ' Two stops at the same X span no entry; the next segment or the fill
+                        ' after the last stop writes that position.
+                        If .Item(i + 1).X = .Item(i).X Then Continue For
                         Dim red1 As Integer = .Item(i).Color.R
                         Dim green1 As Integer = .Item(i).Color.G
                         Dim blue1 As Integer = .Item(i).Color.B
@@ -122,7 +125,7 @@ Public Class genGradientColor
                         Dim green2 As Integer = .Item(i + 1).Color.G
                         Dim blue2 As Integer = .Item(i + 1).Color.B
                         ' Slope per step between neighbouring stops; the divisor is their X
-                        ' distance, so the two stops need different X values. Red 255 at X 0 to
+                        ' distance, never zero after the check above. Red 255 at X 0 to
                         ' red 0 at X 127 gives -255/127 ≈ -2.008; at z = 64, Int(126.496) = 126.
                         Dim rmax As Double = (red2 - red1) / CByte(.Item(i + 1).X - .Item(i).X)
                         Dim gmax As Double = (green2 - green1) / CByte(.Item(i + 1).X - .Item(i).X)
@@ -234,12 +237,14 @@ Public Class genGradientColor
         Dim gphs As Graphics = Graphics.FromImage(img)
         gphs.DrawImage(preimage, New Rectangle(0, 0, 64, 22), New Rectangle(0, 0, 256, 22), GraphicsUnit.Pixel)
         gphs.Dispose()
+        preimage.Dispose()
 
         Dim img24 As Bitmap = New Bitmap(24, 24)
         gphs = Graphics.FromImage(img24)
         gphs.DrawImage(img, New Rectangle(1, 1, 22, 22), New Rectangle(8, 0, 22, 22), GraphicsUnit.Pixel)
         gphs.DrawRectangle(Pens.Black, New Rectangle(0, 0, 23, 23))
         gphs.Dispose()
+        img.Dispose()
         Return img24
     End Function
 
@@ -257,11 +262,13 @@ Public Class genGradientColor
         Dim gphs As Graphics = Graphics.FromImage(img)
         gphs.DrawImage(preimage, New Rectangle(0, 0, 64, 16), New Rectangle(0, 0, 256, 16), GraphicsUnit.Pixel)
         gphs.Dispose()
+        preimage.Dispose()
 
         Dim img16 As Bitmap = New Bitmap(16, 16)
         gphs = Graphics.FromImage(img16)
         gphs.DrawImage(img, New Rectangle(0, 0, 16, 16), New Rectangle(8, 0, 16, 16), GraphicsUnit.Pixel)
         gphs.Dispose()
+        img.Dispose()
         Return img16
     End Function
 

@@ -462,17 +462,18 @@ Public Module modMain
 
     ''' <summary>
     ''' Copy order is not defined. Parallel.For returns only after every copy ends, and rethrows
-    ''' failures from SafeCopy wrapped in an AggregateException. The bar advances once per file, so
-    ''' its Maximum should equal the list count.
+    ''' failures from SafeCopy wrapped in an AggregateException. The bar advances by one per file
+    ''' once the copies have ended, on the caller's thread, so its Maximum should equal the list
+    ''' count.
     ''' </summary>
     Public Sub ParallelFileCopy(files_to_copy As List(Of FILE_COPY_DATA), Optional pbar As ProgressBar = Nothing)
         Threading.Tasks.Parallel.For(0, files_to_copy.Count,
                                      Sub(i)
                                          SafeCopy(files_to_copy(i).source, files_to_copy(i).destination, True)
-                                         If Not pbar Is Nothing Then
-                                             pbar.Value += 1
-                                         End If
                                      End Sub)
+        If Not pbar Is Nothing Then
+            pbar.Value += files_to_copy.Count
+        End If
     End Sub
 
     Public Sub SafeCopy(sourceFileName As String, destFileName As String, overwrite As Boolean)
@@ -480,7 +481,7 @@ Public Module modMain
             If File.Exists(sourceFileName) Then
                 File.Copy(sourceFileName, destFileName, overwrite)
             Else
-                AddLog(LOG_FILE.Trace, "WARNING - modMain.SafeCopy - Source File doesn't exist : " & destFileName)
+                AddLog(LOG_FILE.Trace, "WARNING - modMain.SafeCopy - Source File doesn't exist : " & sourceFileName)
             End If
         Catch e As Exception
             If e.HResult = &H80070020 Then
@@ -512,8 +513,12 @@ Public Module modMain
         bmg.FillRectangle(gray_brush, New Rectangle(tile_size, tile_size, tile_size, tile_size))
 
         bmg.Dispose()
+        gray_brush.Dispose()
+        white_brush.Dispose()
 
+        If alphaBrush IsNot Nothing Then alphaBrush.Dispose()
         alphaBrush = New TextureBrush(bmp)
+        bmp.Dispose()
     End Sub
 
 #Region "Main Skin methods"
@@ -612,6 +617,7 @@ Public Module modMain
 
             Next
 
+            btm.Dispose()
             Return colors_list
         Else
             Return New List(Of Color)
@@ -854,7 +860,9 @@ Public Module modMain
         path.AddLine(New Point(right, bottom), New Point(right, shift))
         path.AddLine(New Point(right, shift), New Point(shift, 0))
 
-        bmg.FillPath(New SolidBrush(color), path)
+        Dim brush As New SolidBrush(color)
+        bmg.FillPath(brush, path)
+        brush.Dispose()
         bmg.DrawPath(Pens.Black, path)
         If is_selected Then
             bmg.DrawPath(Pens.Black, path)
@@ -873,6 +881,7 @@ Public Module modMain
 
         End If
         bmg.Dispose()
+        path.Dispose()
         Return bmp
     End Function
 

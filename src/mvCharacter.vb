@@ -188,7 +188,7 @@ Public Class mvCharacter
         If category = "kid" Then
             ' Handle replacement part
             Select Case name
-                Case "clothing"
+                Case "cloth"
                     If variation < 14 Then
                         variation -= 1
                     End If

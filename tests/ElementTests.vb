@@ -114,6 +114,27 @@ Public Class ElementTests
         Assert.Equal(BodyGray.ToArgb(), PreviewPixel(main, 1, 200).ToArgb())
     End Sub
 
+    ''' <summary>
+    ''' A 96x96 picture and mask on template TV (144x192, mask mode) is centered and copied one to
+    ''' one: its last pixel lands 24 + 95 from the left and 48 + 95 below the template's top.
+    ''' </summary>
+    <Fact>
+    Public Sub APictureSmallerThanItsTemplateIsCopiedOneToOne()
+        Dim main As frmMain = OpenMainFormWithResources()
+        For Each file As genResource.RESOURCE_FILE_DATA In generatorDatabase.GetResourceFromKey("MZ_Male_Body_p01").GetFiles()
+            Using small As New Bitmap(96, 96)
+                Using g As Graphics = Graphics.FromImage(small)
+                    g.Clear(If(file.IsMaskFile, Color.Black, BodyGray))
+                End Using
+                small.Save((GetResourceFolder() & file.Name).Replace("\", Path.DirectorySeparatorChar), Imaging.ImageFormat.Png)
+            End Using
+        Next
+
+        AddElement(main, "MZ_Male_Body_p01")
+        Assert.Equal(BodyGray.ToArgb(), PreviewPixel(main, 24 + 95, 144 + 48 + 95).ToArgb())
+        Assert.Equal(BodyGray.ToArgb(), PreviewPixel(main, 24, 144 + 48).ToArgb())
+    End Sub
+
     <Fact>
     Public Sub ThePreviewZoomsAndItsTemplatesAreFoundAtTheZoom()
         Dim main As frmMain = OpenMainFormWithResources()

@@ -118,9 +118,67 @@ Public Class InitTests
     End Sub
 
     ''' <summary>
+    ''' A second import replaces each resource of the first: the new time keys still differ past
+    ''' the tick count, as resources created within one tick must.
+    ''' </summary>
+    <Theory>
+    <InlineData("MZ")>
+    <InlineData("MV")>
+    <InlineData("MV-like")>
+    Public Sub AReimportGivesEachResourceItsOwnTimeKey(kind As String)
+        ResetProgram()
+        CreateBasicFolders()
+        If kind = "MZ" Then generatorDatabase.InitializeDatabaseForMZ() Else generatorDatabase.InitializeDatabaseForMV()
+        Dim folder As String = MakeGeneratorFolder(If(kind = "MZ", "MZ", "MV"))
+        For i As Integer = 1 To 2
+            If kind = "MZ" Then
+                generatorDatabase.ImportMZFolder(folder, Nothing, New Label)
+            ElseIf kind = "MV" Then
+                generatorDatabase.ImportMVFolder(folder, Nothing, New Label)
+            Else
+                generatorDatabase.ImportMVLikeFolder(folder, "NI", "", "", Nothing, New Label)
+            End If
+        Next
+
+        Dim counts As IEnumerable(Of String) = generatorDatabase.GetResources().Values.Select(Function(r) Split(r.GetTimeKey(), "-")(1))
+        Assert.Equal(2, counts.Distinct().Count())
+    End Sub
+
+    ''' <summary>
+    ''' An old RXGE package with two resources, read within one tick or not: their time keys, and
+    ''' so their file names, differ past the tick count.
+    ''' </summary>
+    <Fact>
+    Public Sub AnRXGEPackageGivesEachResourceItsOwnTimeKey()
+        ResetProgram()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & ".rxge")
+        Using w As New BinaryWriter(IO.File.Create(file))
+            w.Write(UInteger.MaxValue)
+            w.Write("RXGE")
+            w.Write(0UI)
+            w.Write("")
+            w.Write(0)
+            w.Write(2)
+            For Each name As String In {"Long", "Short"}
+                w.Write("Hair")
+                w.Write(False)
+                w.Write(name)
+                w.Write("Me")
+                w.Write("Hair")
+                w.Write(0)
+                w.Write(0)
+            Next
+        End Using
+
+        Dim data As RXGE2 = generatorDatabase.ImportRXGE(file)
+        Dim counts As IEnumerable(Of String) = data.resources.Values.Select(Function(r) Split(r.GetTimeKey(), "-")(1))
+        Assert.Equal(2, counts.Distinct().Count())
+    End Sub
+
+    ''' <summary>
     ''' A database of the old generator (data.dat, gradients.png and the pictures beside it) whose
-    ''' parts are Body and Hair: the imported database has those parts, and the main window lists
-    ''' Hair and its resource.
+    ''' parts are Body and Hair, imported twice from one dialog: the imported database has those
+    ''' parts, and the main window lists Hair and its resource.
     ''' </summary>
     <Fact>
     Public Sub OldDatabaseImportBringsItsParts()
@@ -136,6 +194,9 @@ Public Class InitTests
 
         Dim import As New frmImportOldResources
         import.Show()
+        OpenInFileDialog(dataFile)
+        import.btnSelectFile.PerformClick()
+        import.btnBeginImport.PerformClick()
         OpenInFileDialog(dataFile)
         import.btnSelectFile.PerformClick()
         import.btnBeginImport.PerformClick()

@@ -104,6 +104,26 @@ Public Class MenuTests
         Assert.Equal(1, main.lstCharacterData.Items.Count)
     End Sub
 
+    ''' <summary>
+    ''' The rules name a set whose resource MZ_Male_Body_p02 was deleted since: the rules editor
+    ''' opens and lists the parts of the set's other resources.
+    ''' </summary>
+    <Fact>
+    Public Sub TheRulesEditorOpensOnASetWithADeletedResource()
+        Dim main As frmMain = OpenMainFormWithResources()
+        Dim setFile As String = TempFile(".rxgs2")
+        AddElement(main, "MZ_Male_Body_p02")
+        AddElement(main, "MZ_Male_Body_p01")
+        SaveAs(main, setFile)
+        generatorDatabase.DeleteResource("MZ_Male_Body_p02")
+        generatorDatabase.ChangeRulesSetPath(setFile)
+
+        Dim rules As New frmRandomizeRules
+        rules.Show()
+        Assert.Equal({"Body"}, rules.lstSetParts.Items.Cast(Of String)())
+        rules.Close()
+    End Sub
+
     <Fact>
     Public Sub AnExportedDatabaseIsImportedBack()
         Dim main As frmMain = OpenMainFormWithResources()
@@ -148,5 +168,28 @@ Public Class MenuTests
                                                                    End Sub)
         main.mnuRMMVJSONImportFemale.PerformClick()
         Assert.Equal("Import failure", caption)
+    End Sub
+
+    ''' <summary>
+    ''' An MV JSON of a kid whose clothing is variation 2, below 14, names the clothing one below,
+    ''' MV_Kid_Clothing_p02; its body, variation 5, is not in the database.
+    ''' </summary>
+    <Fact>
+    Public Sub AnMVJSONKidTakesTheClothingOneBelow()
+        InitializeThroughFrmInit("RPG Maker MV")
+        Dim folder As String = MakeGeneratorFolder("MV")
+        Directory.CreateDirectory(Path.Combine(folder, "TV", "Kid"))
+        IO.File.Copy(Path.Combine(folder, "TV", "Male", "TV_Body_p01.png"), Path.Combine(folder, "TV", "Kid", "TV_Clothing2_p02.png"))
+        generatorDatabase.ImportMVFolder(folder, Nothing, New Label)
+        mainForm.ReloadAll()
+
+        Dim file As String = TempFile(".json")
+        IO.File.WriteAllText(file, "{""identity"": ""CharacterGeneratorSettings"", ""version"": ""1.0"", ""kid"": [" &
+                             "{""name"": ""body"", ""variation"": 5, ""gradient"": {}, ""layer"": []}, " &
+                             "{""name"": ""cloth"", ""variation"": 2, ""gradient"": {}, ""layer"": []}]}")
+        OpenInFileDialog(file)
+        WhenShown(Function(f) f.GetType().Name = "MessageBoxForm", Sub(f) f.Close())
+        mainForm.mnuRMMVJSONImportKid.PerformClick()
+        Assert.Equal({"MV_Kid_Clothing_p02"}, ResourceKeys())
     End Sub
 End Class

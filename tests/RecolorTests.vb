@@ -20,6 +20,19 @@ Public Class RecolorTests
         Assert.Equal(Color.Red.ToArgb(), result.GetPixel(1, 0).ToArgb())
     End Sub
 
+    ''' <summary>
+    ''' A stop added at the X of another, as a double click at the end of the gradient picture
+    ''' adds it, still lets the gradient be generated from its stops.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneratedGradientTakesTwoStopsAtOneX()
+        Dim gradient As New genGradientColor("Other", "Test", Color.Red)
+        gradient.GetGeneratedData().Add(New genGradientColor.GRADIENT_GENERATION_DATA With {.X = 0, .Color = Color.Blue})
+        gradient.GenerateColorArray()
+        Assert.Equal(Color.Red.ToArgb(), gradient.GetColorArray()(127).ToArgb())
+        Assert.Equal(Color.Black.ToArgb(), gradient.GetColorArray()(255).ToArgb())
+    End Sub
+
     <Fact>
     Public Sub MaskRecolorsLastPixel()
         ResetProgram()

@@ -545,7 +545,8 @@ Partial Public Class genDatabase
                 pbar.Value = pbar.Maximum
             End If
         Else
-            If gradWriter IsNot Nothing Then gradWriter.Close()
+            ' Opening gradient.dat emptied it, so it gets the unchanged gradients back.
+            If gradWriter IsNot Nothing Then SaveGradientDatabase(gradWriter)
             generatorDatabase.ErrorSavingDatabase()
         End If
 

@@ -287,7 +287,8 @@ Partial Public Class genDatabase
 
             If usepbar Then pbar.Value = pbar.Maximum
         Else
-            If rwrGrad IsNot Nothing Then rwrGrad.Close()
+            ' Opening gradient.dat emptied it, so it gets the unchanged gradients back.
+            If rwrGrad IsNot Nothing Then SaveGradientDatabase(rwrGrad)
             generatorDatabase.ErrorSavingDatabase()
         End If
     End Sub

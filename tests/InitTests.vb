@@ -151,7 +151,7 @@ Public Class InitTests
     <Fact>
     Public Sub AnRXGEPackageGivesEachResourceItsOwnTimeKey()
         ResetProgram()
-        Dim file As String = Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & ".rxge")
+        Dim file As String = TempFile(".rxge")
         Using w As New BinaryWriter(IO.File.Create(file))
             w.Write(UInteger.MaxValue)
             w.Write("RXGE")

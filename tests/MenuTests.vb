@@ -5,10 +5,6 @@
 ''' </summary>
 Public Class MenuTests
 
-    Private Function TempFile(extension As String) As String
-        Return Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & extension)
-    End Function
-
     Private Function SaveAs(main As frmMain, file As String) As String
         generatorCharacter.SetSavePath(file)
         main.mnuSaveCharacter.PerformClick()

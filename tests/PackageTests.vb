@@ -7,7 +7,7 @@ Public Class PackageTests
     ''' An RXGE2 package of the MZ test bodies, with every template.
     ''' </summary>
     Private Function ExportPackage() As String
-        Dim file As String = Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & ".rxge2")
+        Dim file As String = TempFile(".rxge2")
         generatorDatabase.ExportRXGE2(file, generatorDatabase.GetTemplateList(), {"MZ_Male_Body_p01", "MZ_Male_Body_p02"}.ToList())
         Return file
     End Function
@@ -48,7 +48,7 @@ Public Class PackageTests
         OpenMainFormWithResources()
         Dim package As String = ExportPackage()
         generatorDatabase.DeleteResource("MZ_Male_Body_p01")
-        Dim junk As String = Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & ".rxge2")
+        Dim junk As String = TempFile(".rxge2")
         IO.File.WriteAllText(junk, "not a package")
 
         Dim form As New frmRGXE2

@@ -41,7 +41,7 @@ Public Class RandomizeRulesTests
     <Fact>
     Public Sub UntickingASetPartWithNoRowSelectedIsStored()
         Dim main As frmMain = OpenMainFormWithResources()
-        Dim setFile As String = Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & ".rxgs2")
+        Dim setFile As String = TempFile(".rxgs2")
         AddElement(main, "MZ_Male_Body_p01")
         generatorCharacter.SetSavePath(setFile)
         main.mnuSaveCharacter.PerformClick()

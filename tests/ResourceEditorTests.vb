@@ -42,7 +42,7 @@ Public Class ResourceEditorTests
     End Sub
 
     Private Function SavedPicture(width As Integer, height As Integer, fill As Color) As String
-        Dim file As String = Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & ".png")
+        Dim file As String = TempFile(".png")
         Using bmp As New Bitmap(width, height)
             Using g As Graphics = Graphics.FromImage(bmp)
                 g.Clear(fill)

@@ -171,6 +171,13 @@ Public Module TestEnv
     End Sub
 
     ''' <summary>
+    ''' A new path in the temporary folder with the given extension.
+    ''' </summary>
+    Public Function TempFile(extension As String) As String
+        Return Path.Combine(Path.GetTempPath(), "rxg-" & Guid.NewGuid().ToString("N") & extension)
+    End Function
+
+    ''' <summary>
     ''' Raises a mouse event of a control (OnMouseDown, OnMouseUp, OnMouseClick) as a user's click
     ''' does.
     ''' </summary>

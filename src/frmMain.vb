@@ -56,4 +56,9 @@ Partial Public Class frmMain
     ''' </summary>
     Private components As System.ComponentModel.IContainer
 
+    Public Enum EditorMessage As Integer
+        LoseCharacter = 1
+        DatabaseOpens = 2
+    End Enum
+
 End Class

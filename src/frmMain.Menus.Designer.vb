@@ -54,4 +54,15 @@ Partial Class frmMain
     Friend WithEvents barGradient As ToolStripButton
     Friend WithEvents barMaskColor As ToolStripButton
     Friend WithEvents barResources As ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents barRXGE As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuImportMVLike As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AdvancedToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuImportOldDatabaseResources As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem9 As ToolStripSeparator
+    Friend WithEvents mnuEraseDatabaseResources As ToolStripMenuItem
+    Friend WithEvents RPGMakerMZJSONToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuRMMZJSONImport As ToolStripMenuItem
 End Class

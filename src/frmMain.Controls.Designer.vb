@@ -55,4 +55,6 @@ Partial Class frmMain
     Friend WithEvents TabPage2 As TabPage
     Friend WithEvents SplitContainer4 As SplitContainer
     Friend WithEvents mnuNewCharacter As ToolStripMenuItem
+    Friend WithEvents btnZoomMinus As Button
+    Friend WithEvents btnZoomPlus As Button
 End Class

@@ -331,8 +331,7 @@ Public Class genResource
     Public Function GetMasksList() As List(Of String)
 
         Dim ll As New List(Of String)
-        Dim flist_max = _files.Count
-        For i = 1 To flist_max
+        For i = 1 To _files.Count
             Dim fi As RESOURCE_FILE_DATA = _files(i - 1)
             ' Subfiles contribute their stored MaskKey, skipping empty ones. Mask images are read
             ' from disk, and each color that maps to a registered mask adds that mask's key.
@@ -342,8 +341,7 @@ Public Class genResource
                 End If
             ElseIf fi.FileType = RESOURCE_FILE_TYPE.MaskFile Then
                 If fi.IsMaskFile Then
-                    Dim colist As List(Of Color) = GetColorsFromImage(GetImage(fi))
-                    For Each coli In colist
+                    For Each coli In GetColorsFromImage(GetImage(fi))
                         Dim m As genMaskColor = generatorDatabase.GetMaskFromColor(coli)
                         If Not m Is Nothing Then
                             If Not ll.Contains(m.GetKey) Then

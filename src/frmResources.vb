@@ -948,8 +948,7 @@ Public Class frmResources
                 ElseIf Not r.NewImage Is Nothing Or r.IsNew Then
                     picPreview.Image = r.NewImage
                 Else
-                    Dim pic_path As String = GetResourceFolder() & r.InitialName
-                    picPreview.Image = LoadImage(pic_path)
+                    picPreview.Image = LoadImage(GetResourceFolder() & r.InitialName)
                 End If
 
                 ' Relies on GetTemplateList and the cmbFileTemplate items being in the same order.
@@ -1500,9 +1499,8 @@ Public Class frmResources
                 Dim change As ResourceChange = changes_in_resources(change_resource_id)
                 ' One tag per line; lines are trimmed and blank ones skipped. Example: "a", "  b
                 ' ", "" gives ["a","b"]. Repeated tags within one resource are kept.
-                Dim data() As String = txtTags.Lines
                 change.NewTags = New List(Of String)
-                For Each str As String In data
+                For Each str As String In txtTags.Lines
                     ' Ignore empty lines
                     If Trim(str) <> "" Then change.NewTags.Add(Trim(str))
                 Next
@@ -1569,9 +1567,8 @@ Public Class frmResources
                 Dim change As ResourceChange = changes_in_resources(change_resource_id)
                 ' Same parsing as txtTags_TextChanged: one author per line, trimmed, blanks
                 ' skipped.
-                Dim data() As String = txtAuthors.Lines
                 change.NewAuthors = New List(Of String)
-                For Each str As String In data
+                For Each str As String In txtAuthors.Lines
                     ' Ignore empty lines
                     If Trim(str) <> "" Then change.NewAuthors.Add(Trim(str))
                 Next
@@ -1627,8 +1624,7 @@ Public Class frmResources
     ''' </summary>
     Private Sub UpdateResourceListAtIndex(index As Integer)
         ' index is the row position, not the change index.
-        Dim selected_resource_id As Integer = index
-        Dim change_resource_id As Integer = displayed_resources_id(selected_resource_id)
+        Dim change_resource_id As Integer = displayed_resources_id(index)
         Dim change As ResourceChange = changes_in_resources(change_resource_id)
 
         lsvResourceList.BeginUpdate()
@@ -1642,10 +1638,10 @@ Public Class frmResources
         ' Replacing the row can scroll the list, so TopItem is saved and restored. This needs a
         ' non-empty list, which holds because callers pass a selected row.
         Dim current_scroll As Integer = lsvResourceList.TopItem.Index
-        lsvResourceList.Items.RemoveAt(selected_resource_id)
-        lsvResourceList.Items.Insert(selected_resource_id, li)
+        lsvResourceList.Items.RemoveAt(index)
+        lsvResourceList.Items.Insert(index, li)
         ' Re-selects the row; callers hold is_setup_gui, so this raises no detail refresh.
-        lsvResourceList.Items(selected_resource_id).Selected = True
+        lsvResourceList.Items(index).Selected = True
         lsvResourceList.TopItem = lsvResourceList.Items(current_scroll)
         lsvResourceList.EndUpdate()
     End Sub
@@ -2176,8 +2172,7 @@ Public Class frmResources
                             ' Only a file that existed before, on a resource that existed before,
                             ' has a picture on disk to delete.
                             If Not change_file.IsNew And Not change.IsNew Then
-                                Dim file_path As String = GetResourceFolder() & change_file.InitialName
-                                SafeDelete(file_path)
+                                SafeDelete(GetResourceFolder() & change_file.InitialName)
                             End If
                         Else
                             ' Create the new file name
@@ -2195,8 +2190,7 @@ Public Class frmResources
                                 ' The old picture is deleted before the new one is saved under the
                                 ' new name, so a rename combined with a new picture leaves no old
                                 ' file behind.
-                                Dim old_path As String = GetResourceFolder() & change_file.InitialName
-                                SafeDelete(old_path)
+                                SafeDelete(GetResourceFolder() & change_file.InitialName)
                                 change_file.NewImage.Save((GetResourceFolder() & change_file.NewName & ".tmp").Replace("\", IO.Path.DirectorySeparatorChar))
                                 placed_files.Add(change_file.NewName)
                             Else
@@ -2222,8 +2216,7 @@ Public Class frmResources
                     If files_removed = change.NewFiles.Count Then
                         ' When every file is removed or layerless, including the case of no files,
                         ' the resource is not saved and its icon is deleted.
-                        Dim file_path As String = GetResourceFolder() & "Icons\" & change.TimeKey & ".png"
-                        SafeDelete(file_path)
+                        SafeDelete(GetResourceFolder() & "Icons\" & change.TimeKey & ".png")
                     Else
                         ' Copy the icon if not empty
                         If Not change.NewIcon Is Nothing Then

@@ -576,13 +576,13 @@ Public Class frmResources
             If is_displayed Then
                 displayed_resources_id.Add(index)
 
-                Dim Name As String = change.NewName
+                Dim item_name As String = change.NewName
                 ' Removed resources stay listed with a marker so they can be restored.
-                If change.HasBeenDeleted Then Name = "{Removed} " & Name
+                If change.HasBeenDeleted Then item_name = "{Removed} " & item_name
 
                 ' The item key is the change index as text; handlers resolve rows through
                 ' displayed_resources_id instead.
-                Dim li As ListViewItem = lsvResourceList.Items.Add(index.ToString, Name, 0)
+                Dim li As ListViewItem = lsvResourceList.Items.Add(index.ToString, item_name, 0)
                 li.SubItems.Add(GetCategoryString(change))
                 li.SubItems.Add(change.NewPart)
                 li.SubItems.Add(GetAuthorString(change))
@@ -1628,9 +1628,9 @@ Public Class frmResources
         Dim change As ResourceChange = changes_in_resources(change_resource_id)
 
         lsvResourceList.BeginUpdate()
-        Dim Name As String = change.NewName
-        If change.HasBeenDeleted Then Name = "{Removed} " & Name
-        Dim li As New ListViewItem(Name)
+        Dim item_name As String = change.NewName
+        If change.HasBeenDeleted Then item_name = "{Removed} " & item_name
+        Dim li As New ListViewItem(item_name)
         li.SubItems.Add(GetCategoryString(change))
         li.SubItems.Add(change.NewPart)
         li.SubItems.Add(GetAuthorString(change))

@@ -436,16 +436,16 @@ Public Class frmResources
         ' lstMaskColor_SelectedIndexChanged depend on that offset of one.
         imlMask.Images.Add(My.Resources.noColor)
         lstMaskColor.Items.Add("None", 0)
-        Dim mid_id As Integer = 0
+        Dim mask_image_index As Integer = 0
         For Each mask_key As String In generatorDatabase.GetMaskList
-            mid_id += 1
+            mask_image_index += 1
             ' A 16x16 swatch to match imlMask.ImageSize.
             Dim mask_pic As Image = New Bitmap(16, 16)
             Dim gfx As Graphics = Graphics.FromImage(mask_pic)
             gfx.FillRectangle(New SolidBrush(generatorDatabase.GetMask(mask_key).GetColor), New Rectangle(0, 0, 16, 16))
             gfx.Dispose()
             imlMask.Images.Add(mask_pic)
-            lstMaskColor.Items.Add(generatorDatabase.GetMask(mask_key).GetKey, generatorDatabase.GetMask(mask_key).GetName, mid_id)
+            lstMaskColor.Items.Add(generatorDatabase.GetMask(mask_key).GetKey, generatorDatabase.GetMask(mask_key).GetName, mask_image_index)
         Next
         lstMaskColor.EndUpdate()
 

@@ -1218,7 +1218,7 @@ Public Class frmGradientColors
             ' pnlSliders sits 5 px left of picGradient and a slider is 11 px wide, so the slider's
             ' centre lands over the matching gradient pixel.
             newslider.Location = New Point(CInt(Int(g.X * ratio_x)), 0)
-            newslider.Image = GetSliderImage(g.Color, SLIDER_WIDTH, SLIDER_HEIGHT, 5, (cumul = selected_slider))
+            newslider.Image = GetSliderImage(g.Color, SLIDER_WIDTH, SLIDER_HEIGHT, SLIDER_SHIFT, (cumul = selected_slider))
             ' The mouse handlers find a slider's generation entry through this X. That relies on X
             ' being distinct among sliders, and the location text box refuses a position already
             ' taken.

@@ -512,7 +512,7 @@ Public Class frmGradientColors
         '-------------------------------------------------------
         'Check if the category has been modified'
         '----------------------------------------'
-        Dim has_modified_categ As Boolean = False
+        Dim has_changes As Boolean = False
 
         If lstGradientColors.SelectedIndices.Count > 0 Then
             grpGradientProperties.Enabled = True
@@ -527,14 +527,14 @@ Public Class frmGradientColors
         ' Initial value, so renaming back to the initial name reads as unchanged.
         For Each cur As CategoryChanges In changes_in_categories
             If cur.IsNew And Not cur.HasBeenDeleted Then
-                has_modified_categ = True
+                has_changes = True
             ElseIf cur.HasBeenDeleted And Not cur.IsNew Then
-                has_modified_categ = True
+                has_changes = True
             Else
                 ' InitialIndex is the position at load, so moving a category down and back up
                 ' again reads as unchanged.
-                If cur.InitialIndex <> cur.NewIndex Then has_modified_categ = True
-                If cur.InitialName <> cur.NewName Then has_modified_categ = True
+                If cur.InitialIndex <> cur.NewIndex Then has_changes = True
+                If cur.InitialName <> cur.NewName Then has_changes = True
             End If
         Next
 
@@ -543,18 +543,18 @@ Public Class frmGradientColors
         '----------------------------'
         For Each cur As GradientChanges In changes_in_gradients
             If cur.IsNew And Not cur.HasBeenDeleted Then
-                has_modified_categ = True
+                has_changes = True
             ElseIf cur.HasBeenDeleted And Not cur.IsNew Then
-                has_modified_categ = True
+                has_changes = True
             Else
-                If cur.InitialIndex <> cur.NewIndex Then has_modified_categ = True
-                If cur.InitialName <> cur.NewName Then has_modified_categ = True
-                If cur.InitialCategory <> cur.NewCategory Then has_modified_categ = True
-                If cur.InitialColorString <> cur.NewColorString Then has_modified_categ = True
+                If cur.InitialIndex <> cur.NewIndex Then has_changes = True
+                If cur.InitialName <> cur.NewName Then has_changes = True
+                If cur.InitialCategory <> cur.NewCategory Then has_changes = True
+                If cur.InitialColorString <> cur.NewColorString Then has_changes = True
             End If
         Next
 
-        If has_modified_categ Then
+        If has_changes Then
             btnApply.Visible = True
 
             ' The "Discard" tag is what makes FormClosing ask for confirmation.

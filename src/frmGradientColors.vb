@@ -1434,20 +1434,20 @@ Public Class frmGradientColors
         Dim cur_gindex As Integer = lstGradientColors.SelectedIndices(0)
 
         ' For example, e.X = 300 on a 609-px picture gives Int(300 × 256 / 609) = 126.
-        Dim ncolor As Integer = CInt(Int(e.X * 256 / picGradient.Width))
-        If ncolor > 255 Then
-            ncolor = 255
-            If ncolor < 0 Then ncolor = 0
+        Dim new_pos As Integer = CInt(Int(e.X * 256 / picGradient.Width))
+        If new_pos > 255 Then
+            new_pos = 255
+            If new_pos < 0 Then new_pos = 0
         End If
 
         Dim cur As GradientChanges = changes_in_gradients(cur_gindex)
         ' A slider already at that position is kept, since sliders are told apart by their X.
-        If cur.CurrentGradientColor.GetGeneratedData().Exists(Function(d) d.X = ncolor) Then Return
+        If cur.CurrentGradientColor.GetGeneratedData().Exists(Function(d) d.X = new_pos) Then Return
         Dim n_grad_data As genGradientColor.GRADIENT_GENERATION_DATA
-        n_grad_data.X = CByte(ncolor)
+        n_grad_data.X = CByte(new_pos)
         ' The new slider takes the colour already shown at that point, so adding it leaves the
         ' gradient looking the same.
-        n_grad_data.Color = cur.CurrentGradientColor.GetColorArray()(ncolor)
+        n_grad_data.Color = cur.CurrentGradientColor.GetColorArray()(new_pos)
 
         'Adds the new gradient slider'
         cur.CurrentGradientColor.GetGeneratedData().Add(n_grad_data)

@@ -605,18 +605,18 @@ Public Class frmGradientColors
     Private Sub cmbCategory_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCategory.SelectedIndexChanged
         If cmbCategory.SelectedIndex > -1 And cmbCategory.Tag Is Nothing Then
             If lstGradientColors.SelectedIndices.Count > 0 Then
-                Dim newindex As Integer = lstGradientColors.SelectedIndices(0)
-                Dim cur As GradientChanges = changes_in_gradients(newindex)
+                Dim index As Integer = lstGradientColors.SelectedIndices(0)
+                Dim cur As GradientChanges = changes_in_gradients(index)
                 Dim catv As String = cmbCategory.SelectedItem.ToString
                 ' Strips the marker added in UpdateGradientCategoryList, so the gradient stores
                 ' the plain category name.
                 catv = Replace(catv, "{Removed} ", "")
                 cur.NewCategory = catv
 
-                changes_in_gradients.RemoveAt(newindex)
-                changes_in_gradients.Insert(newindex, cur)
+                changes_in_gradients.RemoveAt(index)
+                changes_in_gradients.Insert(index, cur)
 
-                UpdateGradientTable(newindex)
+                UpdateGradientTable(index)
                 RefreshGUI()
 
                 ' A category change can create or clear a duplicate colour string within a

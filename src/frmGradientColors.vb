@@ -1467,7 +1467,7 @@ Public Class frmGradientColors
 
     Private Sub txtSliderLocation_TextChanged(sender As Object, e As EventArgs) Handles txtSliderLocation.TextChanged
         If txtSliderLocation.Tag Is Nothing Then
-            Dim c_l As New List(Of Byte)
+            Dim used_locations As New List(Of Byte)
             Dim cur_gindex As Integer = lstGradientColors.SelectedIndices(0)
 
             'Retrieves the current locations'
@@ -1476,7 +1476,7 @@ Public Class frmGradientColors
                 ' accepted.
                 If i <> selected_slider Then
                     Dim curloc As Byte = changes_in_gradients(cur_gindex).CurrentGradientColor.GetGeneratedData()(i).X
-                    If Not c_l.Contains(curloc) Then c_l.Add(curloc)
+                    If Not used_locations.Contains(curloc) Then used_locations.Add(curloc)
                 End If
             Next
 
@@ -1487,7 +1487,7 @@ Public Class frmGradientColors
             If new_pos < 0 Or new_pos > 255 Then
                 can_be_changed = False
             Else
-                can_be_changed = Not c_l.Contains(CByte(new_pos))
+                can_be_changed = Not used_locations.Contains(CByte(new_pos))
             End If
 
             If can_be_changed Then

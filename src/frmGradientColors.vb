@@ -1251,19 +1251,15 @@ Public Class frmGradientColors
 
     Private Sub GradientSliderMouseUp(sender As Object, e As MouseEventArgs)
         If e.Button = MouseButtons.Left Then
-            Dim cur_slider As PictureBox = sender
             slider_dragging = False
         End If
     End Sub
 
     Private Sub GradientSliderMouseMove(sender As Object, e As MouseEventArgs)
         If e.Button = MouseButtons.Left Then
-            Dim cur_slider As PictureBox = sender
             If slider_dragging = False Then
                 selected_slider_x = e.X
                 slider_dragging = True
-            Else
-                Dim new_loc As Integer = cur_slider.Location.X + e.X - selected_slider_x
             End If
         End If
     End Sub
@@ -1326,7 +1322,6 @@ Public Class frmGradientColors
     ''' MouseDown calls it only once the clicked slider is already the selected one.
     ''' </summary>
     Private Sub GradientSliderDoubleClick(sender As Object, e As EventArgs)
-        Dim cur_slider As PictureBox = sender
         Dim cur_gindex As Integer = lstGradientColors.SelectedIndices(0)
         Dim cdialog As New ColorDialog
 

@@ -353,7 +353,7 @@ Public Class frmTemplates
         Dim enable_apply_button As Boolean = False
         Dim duplicated_key As Boolean = False
         Dim warnings As New Text.StringBuilder
-        Dim c_count As Integer = 0
+        Dim warning_count As Integer = 0
 
         ' New templates only switch Apply on. The size, export count, resource and layer checks
         ' below run only for templates loaded from the database and not removed.
@@ -364,8 +364,8 @@ Public Class frmTemplates
 
             ElseIf t.HasBeenDeleted And Not t.IsNew Then
                 enable_apply_button = True
-                c_count += 1
-                warnings.AppendLine(c_count.ToString + ".You've deleted the template " + t.NewName + ". If you click ''Apply and close'', the resources associated with this template will be permanently removed from your resource folder.")
+                warning_count += 1
+                warnings.AppendLine(warning_count.ToString + ".You've deleted the template " + t.NewName + ". If you click ''Apply and close'', the resources associated with this template will be permanently removed from your resource folder.")
                 'Check if any change has occured
             ElseIf Not t.IsNew And Not t.HasBeenDeleted Then
                 enable_apply_button = enable_apply_button Or Not t.NewKey = t.InitialKey
@@ -378,32 +378,32 @@ Public Class frmTemplates
                 Dim resource_count As Integer = generatorDatabase.GetResourceCount()
                 'Warning if nx or ny = 0
                 If t.NewNumExport.X = 0 Or t.NewNumExport.Y = 0 Then
-                    c_count += 1
+                    warning_count += 1
                     If t.NewNumExport.X = 0 And t.NewNumExport.Y = 0 Then
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The number of export elements is 0×0. You need at least 1×1 element to be able to export your spritesheets.")
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The number of export elements is 0×0. You need at least 1×1 element to be able to export your spritesheets.")
                     ElseIf t.NewNumExport.X = 0 Then
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The number of export elements is 0 horizontally. You need at least 1 element to be able to export your spritesheet.")
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The number of export elements is 0 horizontally. You need at least 1 element to be able to export your spritesheet.")
                     Else
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The number of export elements is 0 vertically. You need at least 1 element to be able to export your spritesheet.")
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The number of export elements is 0 vertically. You need at least 1 element to be able to export your spritesheet.")
                     End If
                 End If
                 'Warning if width and height = 0
                 If t.NewRect.Width = 0 Or t.NewRect.Height = 0 Then
-                    c_count += 1
+                    warning_count += 1
                     If t.NewRect.Width = 0 And t.NewRect.Height = 0 Then
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The width and height of the template are equal to zero.")
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The width and height of the template are equal to zero.")
                     ElseIf t.NewRect.Width = 0 Then
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The width of the template is equal to zero.")
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The width of the template is equal to zero.")
                     Else
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The height of the template is equal to zero.")
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The height of the template is equal to zero.")
                     End If
                 End If
                 'Warning if resources will be deleted
                 If Not t.NewRect.Width = t.InitialRect.Width Or Not t.NewRect.Height = t.InitialRect.Height Then
                     If resource_count > 0 Then
                         'Warning if subfiles will be deleted
-                        c_count += 1
-                        warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The dimensions have been changed. If you click ''Apply and close'', the subfiles resources associated with this template will be permanently removed from your resource folder. Click Cancel to forfeit all changes.")
+                        warning_count += 1
+                        warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The dimensions have been changed. If you click ''Apply and close'', the subfiles resources associated with this template will be permanently removed from your resource folder. Click Cancel to forfeit all changes.")
                     End If
                 End If
                 'Warning if the color mode is changed
@@ -411,13 +411,13 @@ Public Class frmTemplates
                     enable_apply_button = True
                     If resource_count > 0 Then
                         'Warning if mask/file will be deleted
-                        c_count += 1
+                        warning_count += 1
                         ' The message is chosen from the loaded mode, since only two modes are
                         ' handled.
                         If t.InitialColoring = genTemplate.COLOR_MODE.Files Then
-                            warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The color mode has been changed from Subfiles to Mask. If you click ''Apply and close'', the subfiles resources associated with this template will be permanently removed from your resource folder. Click Cancel to forfeit all changes.")
+                            warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The color mode has been changed from Subfiles to Mask. If you click ''Apply and close'', the subfiles resources associated with this template will be permanently removed from your resource folder. Click Cancel to forfeit all changes.")
                         Else
-                            warnings.AppendLine(c_count.ToString + ". Template " + t.NewName + " : The color mode has been changed from Mask to Subfiles. If you click ''Apply and close'', the mask resources associated with this template will be permanently removed from your resource folder. Click Cancel to forfeit all changes.")
+                            warnings.AppendLine(warning_count.ToString + ". Template " + t.NewName + " : The color mode has been changed from Mask to Subfiles. If you click ''Apply and close'', the mask resources associated with this template will be permanently removed from your resource folder. Click Cancel to forfeit all changes.")
                         End If
                     End If
                 End If
@@ -434,8 +434,8 @@ Public Class frmTemplates
                             'The second occurence of the current key needs a warning.
                             If Not associated_warnings.Contains(l.NewKey) Then
                                 associated_warnings.Add(l.NewKey)
-                                c_count += 1
-                                warnings.AppendLine(c_count.ToString + ". Layer " + l.NewKey + " is drawn several times in template " + t.NewName + ". This shouldn't be correct.")
+                                warning_count += 1
+                                warnings.AppendLine(warning_count.ToString + ". Layer " + l.NewKey + " is drawn several times in template " + t.NewName + ". This shouldn't be correct.")
                             End If
 
                         End If
@@ -445,8 +445,8 @@ Public Class frmTemplates
                         enable_apply_button = True
                     ElseIf l.HasBeenDeleted And Not l.IsNew Then
                         enable_apply_button = True
-                        c_count += 1
-                        warnings.AppendLine(c_count.ToString + ". Layer " + l.NewKey + " from template " + t.NewName + " has been deleted. If you click ""Apply and close"", all corresponding resources will be removed.")
+                        warning_count += 1
+                        warnings.AppendLine(warning_count.ToString + ". Layer " + l.NewKey + " from template " + t.NewName + " has been deleted. If you click ""Apply and close"", all corresponding resources will be removed.")
                     Else
                         enable_apply_button = enable_apply_button Or Not l.NewKey = l.InitialKey
                         enable_apply_button = enable_apply_button Or Not l.NewDesc = l.InitialDesc
@@ -493,8 +493,8 @@ Public Class frmTemplates
                     If Not duplicated_keys_already.Contains(t_current.NewKey) Then
                         ' Any clash disables Apply below.
                         duplicated_key = True
-                        c_count += 1
-                        warnings.AppendLine(c_count.ToString + ". /!\ Key " + t_current.NewKey + " was used by another template. You cannot use former name as long as they have not been completely removed with ''Apply and close''.")
+                        warning_count += 1
+                        warnings.AppendLine(warning_count.ToString + ". /!\ Key " + t_current.NewKey + " was used by another template. You cannot use former name as long as they have not been completely removed with ''Apply and close''.")
                         duplicated_keys_already.Add(t_current.NewKey)
                     End If
                 Else
@@ -504,8 +504,8 @@ Public Class frmTemplates
                         If Not duplicated_keys_already.Contains(t_current.NewKey) Then
                             duplicated_keys_already.Add(t_current.NewKey)
                             duplicated_key = True
-                            c_count += 1
-                            warnings.AppendLine(c_count.ToString + ". /!\ Key " + t_current.NewKey + " is duplicated. Each key must be different to allow the save of your changes.")
+                            warning_count += 1
+                            warnings.AppendLine(warning_count.ToString + ". /!\ Key " + t_current.NewKey + " is duplicated. Each key must be different to allow the save of your changes.")
                         End If
                     End If
                 End If
@@ -519,15 +519,15 @@ Public Class frmTemplates
             For b = a + 1 To changes_in_templates.Count - 1
                 If Not (changes_in_templates(a).HasBeenDeleted Or changes_in_templates(b).HasBeenDeleted) Then
                     If Overlap(changes_in_templates(a).NewRect, changes_in_templates(b).NewRect) Then
-                        c_count += 1
-                        warnings.AppendLine(c_count.ToString + ". Templates " + changes_in_templates(a).NewName + " and " + changes_in_templates(b).NewName + " are overlapping.")
+                        warning_count += 1
+                        warnings.AppendLine(warning_count.ToString + ". Templates " + changes_in_templates(a).NewName + " and " + changes_in_templates(b).NewName + " are overlapping.")
                     End If
                 End If
             Next
         Next
 
         'Refresh warning message
-        If c_count > 0 Then
+        If warning_count > 0 Then
             txtWarnings.Text = warnings.ToString
         Else
             txtWarnings.Text = "No warnings."

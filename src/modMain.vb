@@ -46,23 +46,22 @@ Public Module modMain
     ''' list.
     ''' </summary>
     Public Function GetVersionHistory() As List(Of String)
-        Dim version_list As List(Of String) = {"0.68a",
-                                               "0.68",
-                                               "0.67",
-                                               "0.66",
-                                               "0.65",
-                                               "0.64",
-                                               "0.63",
-                                               "0.62",
-                                               "0.61",
-                                               "0.60",
-                                               "0.59",
-                                               "0.58",
-                                               "0.57",
-                                               "0.56",
-                                               "0.55",
-                                               "0.50"}.ToList
-        Return version_list
+        Return {"0.68a",
+                "0.68",
+                "0.67",
+                "0.66",
+                "0.65",
+                "0.64",
+                "0.63",
+                "0.62",
+                "0.61",
+                "0.60",
+                "0.59",
+                "0.58",
+                "0.57",
+                "0.56",
+                "0.55",
+                "0.50"}.ToList
     End Function
 
     Public serverVersion As String = ""

@@ -930,10 +930,10 @@ Public Module modMain
 
                 Dim templates_count As Integer = Val(reader.ReadLine)
                 For i As Integer = 1 To templates_count
-                    Dim path As String = reader.ReadLine
-                    Dim path_data As String = reader.ReadLine
-                    If Not savedPaths.Templates_Exports.ContainsKey(path) Then
-                        savedPaths.Templates_Exports.Add(path, path_data)
+                    Dim template_key As String = reader.ReadLine
+                    Dim export_path As String = reader.ReadLine
+                    If Not savedPaths.Templates_Exports.ContainsKey(template_key) Then
+                        savedPaths.Templates_Exports.Add(template_key, export_path)
                     End If
                 Next
 

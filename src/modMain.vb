@@ -713,9 +713,9 @@ Public Module modMain
             Dim decompressed_strm As New MemoryStream
             gz_strm.CopyTo(decompressed_strm)
             Dim ms() As Byte = decompressed_strm.ToArray
-            Using compressedFileStream = New System.IO.FileStream(path, System.IO.FileMode.CreateNew, System.IO.FileAccess.Write)
+            Using outputFileStream = New System.IO.FileStream(path, System.IO.FileMode.CreateNew, System.IO.FileAccess.Write)
                 'Decompression
-                compressedFileStream.Write(ms, 0, ms.Length)
+                outputFileStream.Write(ms, 0, ms.Length)
             End Using
 
             gz_strm.Close()
@@ -733,8 +733,8 @@ Public Module modMain
             Dim content(length - 1) As Byte
             strmb.BaseStream.Read(content, 0, length)
 
-            Using compressedFileStream = New System.IO.FileStream(path, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-                compressedFileStream.Write(content, 0, content.Length)
+            Using outputFileStream = New System.IO.FileStream(path, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+                outputFileStream.Write(content, 0, content.Length)
             End Using
 
         End If
@@ -746,8 +746,8 @@ Public Module modMain
     ''' empty file is created and Length throws.
     ''' </summary>
     Public Sub WriteImageFromBytes(path As String, bytes() As Byte)
-        Using compressedFileStream = New System.IO.FileStream(path, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            compressedFileStream.Write(bytes, 0, bytes.Length)
+        Using outputFileStream = New System.IO.FileStream(path, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+            outputFileStream.Write(bytes, 0, bytes.Length)
         End Using
     End Sub
 

@@ -643,15 +643,15 @@ Public Module modMain
             ' Closing flushes the final gzip block and footer. Without it the bytes are truncated.
             ' ToArray still works after the MemoryStream is closed.
             gz_strm.Close()
-            Dim ms() As Byte = strm.ToArray
+            Dim compressed() As Byte = strm.ToArray
 
             ' Four-byte little-endian length, read back by ReadInt32 in the matching reader.
-            strmb.Write(ms.Length)
-            strmb.BaseStream.Write(ms, 0, ms.Length)
+            strmb.Write(compressed.Length)
+            strmb.BaseStream.Write(compressed, 0, compressed.Length)
 
             ' WRITE FILE DEBUG
             Using compressedFileStream = New System.IO.FileStream(path & ".gz", System.IO.FileMode.Create, System.IO.FileAccess.Write)
-                compressedFileStream.Write(ms, 0, ms.Length)
+                compressedFileStream.Write(compressed, 0, compressed.Length)
             End Using
 
             strm.Close()
@@ -670,12 +670,12 @@ Public Module modMain
         If File.Exists(path) Then
 
             Dim fs_read As New FileStream(path, FileMode.Open, FileAccess.Read)
-            Dim ms(fs_read.Length - 1) As Byte
+            Dim content(fs_read.Length - 1) As Byte
 
-            fs_read.Read(ms, 0, fs_read.Length)
+            fs_read.Read(content, 0, fs_read.Length)
 
-            strmb.Write(ms.Length)
-            strmb.BaseStream.Write(ms, 0, ms.Length)
+            strmb.Write(content.Length)
+            strmb.BaseStream.Write(content, 0, content.Length)
 
             fs_read.Close()
         Else
@@ -712,10 +712,10 @@ Public Module modMain
 
             Dim decompressed_strm As New MemoryStream
             gz_strm.CopyTo(decompressed_strm)
-            Dim ms() As Byte = decompressed_strm.ToArray
+            Dim decompressed() As Byte = decompressed_strm.ToArray
             Using outputFileStream = New System.IO.FileStream(path, System.IO.FileMode.CreateNew, System.IO.FileAccess.Write)
                 'Decompression
-                outputFileStream.Write(ms, 0, ms.Length)
+                outputFileStream.Write(decompressed, 0, decompressed.Length)
             End Using
 
             gz_strm.Close()

@@ -584,8 +584,8 @@ Public Module modMain
             Dim ptr As IntPtr = bmp_data.Scan0
 
             ' Declare an array to hold the bytes of the bitmap.
-            Dim i As Integer = Math.Abs(bmp_data.Stride) * bmp_data.Height
-            Dim rgb_values(i - 1) As Byte
+            Dim bytes_count As Integer = Math.Abs(bmp_data.Stride) * bmp_data.Height
+            Dim rgb_values(bytes_count - 1) As Byte
 
             ' Copy the RGB values into the array.
             Marshal.Copy(ptr, rgb_values, 0, rgb_values.Length)

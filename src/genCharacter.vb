@@ -133,8 +133,8 @@ Public Class genCharacter
                     ' Every mask of the resource starts uncoloured. Masks absent from the file
                     ' stay Nothing, and a file key that is not a mask of the resource is rejected
                     ' below.
-                    For Each kvp As String In resource.GetMasksList
-                        character.colors.Add(kvp, Nothing)
+                    For Each mask As String In resource.GetMasksList
+                        character.colors.Add(mask, Nothing)
                     Next
 
                     sr.ReadLine()
@@ -294,8 +294,8 @@ Public Class genCharacter
 
                     'comment
                     character.colors = New Dictionary(Of String, genGradientColor)
-                    For Each kvp As String In resource.GetMasksList
-                        character.colors.Add(kvp, Nothing)
+                    For Each mask As String In resource.GetMasksList
+                        character.colors.Add(mask, Nothing)
                     Next
 
                     sr.ReadLine()
@@ -463,8 +463,8 @@ Public Class genCharacter
 
                         'comment
                         character.colors = New Dictionary(Of String, genGradientColor)
-                        For Each kvp As String In resource.GetMasksList
-                            character.colors.Add(kvp, Nothing)
+                        For Each mask As String In resource.GetMasksList
+                            character.colors.Add(mask, Nothing)
                         Next
 
                         sr.ReadLine()
@@ -781,11 +781,11 @@ Public Class genCharacter
         info.resource = resource
 
         info.colors = New Dictionary(Of String, genGradientColor)
-        For Each kvp As String In info.resource.GetMasksList
-            If everycolor.ContainsKey(kvp) = True Then
-                info.colors.Add(kvp, everycolor(kvp))
+        For Each mask As String In info.resource.GetMasksList
+            If everycolor.ContainsKey(mask) = True Then
+                info.colors.Add(mask, everycolor(mask))
             Else
-                info.colors.Add(kvp, Nothing)
+                info.colors.Add(mask, Nothing)
             End If
         Next
 
@@ -820,8 +820,8 @@ Public Class genCharacter
         Dim totalcredits As New List(Of String)
 
         For Each element As CharacterElement In _elements
-            For Each kvp As String In element.resource.GetAuthors
-                If totalcredits.Contains(kvp) = False Then totalcredits.Add(kvp)
+            For Each author As String In element.resource.GetAuthors
+                If totalcredits.Contains(author) = False Then totalcredits.Add(author)
             Next
         Next
 
@@ -862,22 +862,22 @@ Public Class genCharacter
         'Check all parts.
         Dim partrules As Dictionary(Of String, genRandomizer.PartRandomRules) = generatorDatabase.GetRandomRules.GetPartRules
 
-        For Each kvp As String In category.GetPartList
+        For Each part As String In category.GetPartList
             ' Parts held by the random-rules set file are skipped here, and so are never put in
             ' refused_parts.
-            If approved_setparts.Contains(kvp) = False Then
+            If approved_setparts.Contains(part) = False Then
                 Dim refused_part As Boolean = True
 
                 'If we have rules, check if the part can be added.
-                If partrules.ContainsKey(kvp) Then
+                If partrules.ContainsKey(part) Then
                     ' Next(1, 100) returns 1 to 99. With a FillProbability of 30, draws of 31 to
                     ' 99 set the flag to True.
-                    refused_part = _random.Next(1, 100) > partrules(kvp).FillProbability
+                    refused_part = _random.Next(1, 100) > partrules(part).FillProbability
                 End If
 
                 'If not, then add it.
                 If refused_part = False Then
-                    refused_parts.Add(kvp)
+                    refused_parts.Add(part)
                 End If
             End If
         Next
@@ -885,19 +885,19 @@ Public Class genCharacter
         'Prepare a list of masks already used.
         Dim existing_masks As New Dictionary(Of String, genGradientColor)
 
-        For Each kvp As String In everywhere_colors.Keys
-            existing_masks(kvp) = Nothing
+        For Each mask As String In everywhere_colors.Keys
+            existing_masks(mask) = Nothing
         Next
 
         Dim stuffToRandomize As Dictionary(Of String, List(Of String)) = generatorDatabase.GetPossibleRNDResources(category.GetName, refused_parts)
 
-        For Each kvp As String In stuffToRandomize.Keys
-            If stuffToRandomize(kvp).Count > 0 Then
+        For Each part As String In stuffToRandomize.Keys
+            If stuffToRandomize(part).Count > 0 Then
 
                 ' Next(1, Count + 1) returns 1 to Count, and the index below subtracts 1. With 5
                 ' candidates, a draw of 1 to 5 becomes an index of 0 to 4.
-                Dim get_resource As Integer = _random.Next(1, stuffToRandomize(kvp).Count + 1)
-                Dim resource As genResource = generatorDatabase.GetResourceFromKey(stuffToRandomize(kvp).Item(get_resource - 1))
+                Dim get_resource As Integer = _random.Next(1, stuffToRandomize(part).Count + 1)
+                Dim resource As genResource = generatorDatabase.GetResourceFromKey(stuffToRandomize(part).Item(get_resource - 1))
 
                 Dim element_colors As New Dictionary(Of String, genGradientColor)
 
@@ -924,7 +924,7 @@ Public Class genCharacter
 
                 ' This calls the category-mode overload, which does not write the chosen colours
                 ' back into everywhere_colors.
-                AddElement(resource, category.GetName, kvp, element_colors)
+                AddElement(resource, category.GetName, part, element_colors)
             End If
         Next
     End Sub

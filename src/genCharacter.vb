@@ -847,7 +847,7 @@ Public Class genCharacter
         _needSave = True
         _elements = New List(Of CharacterElement)
 
-        Dim refused_parts As New List(Of String)
+        Dim accepted_parts As New List(Of String)
         Dim approved_setparts As New List(Of String)
 
         Dim setfilename As String = generatorDatabase.GetRandomRules.GetSetPath
@@ -864,7 +864,7 @@ Public Class genCharacter
 
         For Each part As String In category.GetPartList
             ' Parts held by the random-rules set file are skipped here, and so are never put in
-            ' refused_parts.
+            ' accepted_parts.
             If approved_setparts.Contains(part) = False Then
                 Dim refused_part As Boolean = True
 
@@ -877,7 +877,7 @@ Public Class genCharacter
 
                 'If not, then add it.
                 If refused_part = False Then
-                    refused_parts.Add(part)
+                    accepted_parts.Add(part)
                 End If
             End If
         Next
@@ -889,7 +889,7 @@ Public Class genCharacter
             existing_masks(mask) = Nothing
         Next
 
-        Dim stuffToRandomize As Dictionary(Of String, List(Of String)) = generatorDatabase.GetPossibleRNDResources(category.GetName, refused_parts)
+        Dim stuffToRandomize As Dictionary(Of String, List(Of String)) = generatorDatabase.GetPossibleRNDResources(category.GetName, accepted_parts)
 
         For Each part As String In stuffToRandomize.Keys
             If stuffToRandomize(part).Count > 0 Then

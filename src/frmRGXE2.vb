@@ -868,12 +868,12 @@ Public Class frmRGXE2
                 If zones_check(i).X >= 0 And zones_check(i).Y >= 0 Then
 
                     ' Ends True when any template, the reference one included, overlaps the zone.
-                    Dim positible As Boolean = False
+                    Dim occupied As Boolean = False
                     For Each te As genTemplate In generatorDatabase.GetTemplates.Values
-                        positible = positible Or Overlap(te.GetRectangle(1.0), zones_check(i))
+                        occupied = occupied Or Overlap(te.GetRectangle(1.0), zones_check(i))
                     Next
 
-                    If Not positible Then
+                    If Not occupied Then
                         Dim this_one As New TemplateCoordPossibility
                         this_one.X = zones_check(i).X
                         this_one.Y = zones_check(i).Y

@@ -577,10 +577,6 @@ Public Class frmRGXE2
 
     Private Sub btnSelectFile_Click(sender As Object, e As EventArgs) Handles btnSelectFile.Click
 
-        'Init counter
-        Dim nbResources As New System.Text.StringBuilder()
-        Dim previousResourceCount As Integer = generatorDatabase.GetResourceCount()
-
         'Ask user for file path
         Dim fileDialog As New OpenFileDialog()
         With fileDialog

@@ -735,8 +735,7 @@ Public Class frmRGXE2
             ' are neither recorded nor written.
             If Not IsInResourceFolder(filename) Then Continue For
             'Add the file to the resource
-            Dim the_resource As genResource = generatorDatabase.GetResourceFromKey(key)
-            the_resource.AddFile(file)
+            generatorDatabase.GetResourceFromKey(key).AddFile(file)
             'Write the image
             Dim file_key As String = resource.GetKey & "|" & resource.GetTimeKey() & "|" & file.Name
             WriteImageFromBytes(filename, imported_resources.resource_files(file_key))

@@ -323,12 +323,12 @@ Public Class frmCategory
 
     Private Sub btnApply_Click(sender As Object, e As EventArgs) Handles btnApply.Click
         ' Save all changes! 
-        Dim str_c As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "category.dat")
-        Dim str_r As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "randomizer.dat")
-        Dim str_d As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "resources.dat")
+        Dim categoryWriter As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "category.dat")
+        Dim randomizerWriter As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "randomizer.dat")
+        Dim resourcesWriter As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "resources.dat")
         ' All three writers are opened before anything in the database is cleared. If any of them
         ' is Nothing, the in-memory database is left untouched.
-        If (str_c IsNot Nothing) And (str_r IsNot Nothing) And (str_d IsNot Nothing) Then
+        If (categoryWriter IsNot Nothing) And (randomizerWriter IsNot Nothing) And (resourcesWriter IsNot Nothing) Then
             AddLog(LOG_FILE.Category, "-------------------------------------------")
             AddLog(LOG_FILE.Category, "Applying all changes.")
             ' Categories and parts are rebuilt from scratch, so the order of
@@ -395,9 +395,9 @@ Public Class frmCategory
             Next
             loadingForm.ResetProgressBar("Database save...", 0)
             ' Writing happens only after both loops have finished changing the in-memory database.
-            generatorDatabase.SaveCategoryDatabase(str_c)
-            generatorDatabase.SaveRandomizerDatabase(str_r)
-            generatorDatabase.SaveResourceDatabase(str_d)
+            generatorDatabase.SaveCategoryDatabase(categoryWriter)
+            generatorDatabase.SaveRandomizerDatabase(randomizerWriter)
+            generatorDatabase.SaveResourceDatabase(resourcesWriter)
             ' Marks the save so that FormClosing does not ask to discard changes when Me.Close
             ' runs below.
             btnApply.Tag = "Saved"
@@ -409,9 +409,9 @@ Public Class frmCategory
         Else
             ' Each writer that did open has emptied its file: it gets the unchanged database back
             ' and is closed.
-            If str_c IsNot Nothing Then generatorDatabase.SaveCategoryDatabase(str_c)
-            If str_r IsNot Nothing Then generatorDatabase.SaveRandomizerDatabase(str_r)
-            If str_d IsNot Nothing Then generatorDatabase.SaveResourceDatabase(str_d)
+            If categoryWriter IsNot Nothing Then generatorDatabase.SaveCategoryDatabase(categoryWriter)
+            If randomizerWriter IsNot Nothing Then generatorDatabase.SaveRandomizerDatabase(randomizerWriter)
+            If resourcesWriter IsNot Nothing Then generatorDatabase.SaveResourceDatabase(resourcesWriter)
             generatorDatabase.ErrorSavingDatabase()
         End If
     End Sub

@@ -78,7 +78,7 @@ Public Class frmRandomizeRules
     ''' </summary>
     Private Sub SetupGUI()
         ' Get and store the data
-        Dim parts As List(Of String) = generatorDatabase.GetPartList()
+        Dim part_list As List(Of String) = generatorDatabase.GetPartList()
         Dim rules As Dictionary(Of String, genRandomizer.PartRandomRules) = generatorDatabase.GetRandomRules.GetPartRules()
         changes_in_rules = New List(Of RuleChange)
 
@@ -127,24 +127,24 @@ Public Class frmRandomizeRules
 
         Me.parts = New List(Of String)
 
-        For i As Integer = 0 To parts.Count - 1
+        For i As Integer = 0 To part_list.Count - 1
             ' Parts without an entry in the rules dictionary get no row, no RuleChange and no
             ' place in Me.parts.
-            If rules.ContainsKey(parts(i)) Then
-                Me.parts.Add(parts(i))
+            If rules.ContainsKey(part_list(i)) Then
+                Me.parts.Add(part_list(i))
 
                 ' Initial and new values start equal, so the part counts as changed only after the
                 ' slider moves. Each entry is added in the same step as its list row, so the
                 ' indexes of both match.
                 Dim added_rule As New RuleChange With {
-                    .InitialProbability = rules(parts(i)).FillProbability,
-                    .NewProbability = rules(parts(i)).FillProbability
+                    .InitialProbability = rules(part_list(i)).FillProbability,
+                    .NewProbability = rules(part_list(i)).FillProbability
                 }
                 changes_in_rules.Add(added_rule)
 
-                Dim tmp_item As ListViewItem = New ListViewItem(parts(i))
+                Dim tmp_item As ListViewItem = New ListViewItem(part_list(i))
                 ' Shown as a percentage, for example 35 becomes "35 %".
-                tmp_item.SubItems.Add(rules(parts(i)).FillProbability.ToString & " %")
+                tmp_item.SubItems.Add(rules(part_list(i)).FillProbability.ToString & " %")
                 lstPartsData.Items.Add(tmp_item)
             End If
         Next

@@ -50,19 +50,19 @@ Public Class frmRandomizeRules
     End Sub
 
     Private Sub CheckChanges()
-        Dim value As Boolean = False
-        value = value Or (changes_in_set.InitialPath <> changes_in_set.NewPath)
+        Dim has_changes As Boolean = False
+        has_changes = has_changes Or (changes_in_set.InitialPath <> changes_in_set.NewPath)
         ' The count check catches parts that were only added. The Except test catches swaps with
         ' equal counts: initial {A, B} and new {A, C} both have 2 items, but Except returns {B}.
-        value = value Or (changes_in_set.InitialParts.Count <> changes_in_set.NewParts.Count)
+        has_changes = has_changes Or (changes_in_set.InitialParts.Count <> changes_in_set.NewParts.Count)
         If changes_in_set.InitialParts.Except(changes_in_set.NewParts).Any Then
-            value = True
+            has_changes = True
         End If
         For Each r As RuleChange In changes_in_rules
-            value = value Or (r.InitialProbability <> r.NewProbability)
+            has_changes = has_changes Or (r.InitialProbability <> r.NewProbability)
         Next
 
-        If value Then
+        If has_changes Then
             btnApply.Visible = True
             btnCancel.Text = "Discard changes"
             btnCancel.Tag = "Discard"

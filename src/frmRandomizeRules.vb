@@ -245,23 +245,23 @@ Public Class frmRandomizeRules
 
     Private Sub btnLoadSet_Click(sender As Object, e As EventArgs) Handles btnLoadSet.Click
         ' Loading the set
-        Dim file As New OpenFileDialog()
-        file.CheckFileExists = True
-        file.CheckPathExists = True
-        file.Filter = "RMX-Gen Set file|*.rxgs2"
-        file.Multiselect = False
-        file.ReadOnlyChecked = False
-        file.ShowHelp = False
-        file.ShowReadOnly = False
-        file.Title = "Select a character set"
-        If file.ShowDialog() = DialogResult.OK Then
+        Dim fileDialog As New OpenFileDialog()
+        fileDialog.CheckFileExists = True
+        fileDialog.CheckPathExists = True
+        fileDialog.Filter = "RMX-Gen Set file|*.rxgs2"
+        fileDialog.Multiselect = False
+        fileDialog.ReadOnlyChecked = False
+        fileDialog.ShowHelp = False
+        fileDialog.ShowReadOnly = False
+        fileDialog.Title = "Select a character set"
+        If fileDialog.ShowDialog() = DialogResult.OK Then
             ' Test if the file is a valid set file
             Dim ch As New genCharacter()
-            If ch.IsSetFile(file.FileName) Then
+            If ch.IsSetFile(fileDialog.FileName) Then
                 ' A newly loaded set starts with every part fixed. Initial parts stay the stored
                 ' ones, so loading the stored set again with other fixed parts is a pending change.
-                changes_in_set.NewPath = file.FileName
-                complete_set_parts = ch.ReadPartsFromSet(file.FileName)
+                changes_in_set.NewPath = fileDialog.FileName
+                complete_set_parts = ch.ReadPartsFromSet(fileDialog.FileName)
                 changes_in_set.NewParts = New List(Of String)
                 For Each part_key As String In complete_set_parts
                     changes_in_set.NewParts.Add(part_key)

@@ -61,14 +61,14 @@ Public Class frmExportPicture
     End Sub
     Private Sub SelectTemplate(key As String)
         ' Erase image -> generate.
-        Dim temp As genTemplate = generatorDatabase.GetTemplate(key)
-        template_width = temp.GetWidth()
-        template_height = temp.GetHeight()
-        nX = temp.GetSheetNx()
-        nY = temp.GetSheetNy()
+        Dim template As genTemplate = generatorDatabase.GetTemplate(key)
+        template_width = template.GetWidth()
+        template_height = template.GetHeight()
+        nX = template.GetSheetNx()
+        nY = template.GetSheetNy()
         ' Example: tiles 48 wide with 4 per row give a 192-pixel sheet width.
-        total_width = template_width * temp.GetSheetNx()
-        total_height = template_height * temp.GetSheetNy()
+        total_width = template_width * template.GetSheetNx()
+        total_height = template_height * template.GetSheetNy()
 
         ' Select the first tile possible by default.
         tileX = 1

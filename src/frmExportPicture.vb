@@ -254,14 +254,14 @@ Public Class frmExportPicture
                         While i < template_width And currentTileEmpty
 
                             ' Check tile
-                            Dim rtot, a As Integer
-                            rtot = ((curX - 1) * template_width) + i
-                            a = ((curY - 1) * template_height) + j
+                            Dim pixelX, pixelY As Integer
+                            pixelX = ((curX - 1) * template_width) + i
+                            pixelY = ((curY - 1) * template_height) + j
                             ' Offsets assume rows packed at total_width * 4 bytes, which holds
                             ' because 32bpp rows need no padding. Byte +3 is alpha. Example:
-                            ' 32-pixel tiles, tile (2,1), pixel (0,0) gives rtot = 32, a = 0, pos
-                            ' = 128.
-                            Dim pos As Integer = ((a * total_width) + rtot) * 4
+                            ' 32-pixel tiles, tile (2,1), pixel (0,0) gives pixelX = 32, pixelY = 0,
+                            ' pos = 128.
+                            Dim pos As Integer = ((pixelY * total_width) + pixelX) * 4
                             ' A tile counts as empty only when every pixel has alpha 0. The first
                             ' visible pixel marks it used and ends both While loops early.
                             If bmpBytes(pos + 3) > 0 Then

@@ -81,18 +81,18 @@ Public Class frmExportPicture
 
         ' Generate background
         Dim i, j As Integer
-        Dim col2 As Byte = 1
+        Dim rowStartsWithBlack As Byte = 1
         Dim startWithBlack As Byte = 0
         fake_bg = New Bitmap(total_width, total_height)
         Dim g As Graphics = Graphics.FromImage(fake_bg)
-        ' col2 flips per row, so each row starts on the other color. startWithBlack flips per
-        ' tile, making a checkerboard. Row 1 starts light, row 2 starts dark.
+        ' rowStartsWithBlack flips per row, so each row starts on the other color. startWithBlack
+        ' flips per tile, making a checkerboard. Row 1 starts light, row 2 starts dark.
         For i = 1 To nY
-            If col2 = 0 Then
-                col2 = 1
+            If rowStartsWithBlack = 0 Then
+                rowStartsWithBlack = 1
                 startWithBlack = 1
             Else
-                col2 = 0
+                rowStartsWithBlack = 0
                 startWithBlack = 0
             End If
             For j = 1 To nX

@@ -10,11 +10,11 @@ Public Class frmAbout
             Case "N"
                 lblVersion.Text = "Version " & generatorVersion & vbNewLine & "New release online: " & serverVersion
         End Select
-        Dim cString As New LinkLabel.Link
+        Dim siteLink As New LinkLabel.Link
         ' The click handler opens LinkData, so changing urlSite.Text changes the opened address.
-        cString.LinkData = urlSite.Text
-        urlSite.Links.Add(cString)
-        cString.Length = urlSite.Text.Length
+        siteLink.LinkData = urlSite.Text
+        urlSite.Links.Add(siteLink)
+        siteLink.Length = urlSite.Text.Length
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click

@@ -53,12 +53,8 @@ Public Class frmStartup
     End Sub
 
     Private Sub CheckUpdatesAndClose()
-        Dim str As String
-
-        str = IsUpToDate()
-
         ' Only the result "N" announces a new release; any other value closes without a message.
-        If str = "N" Then MessageBox.Show("Version " & serverVersion & " of the RPG Maker Extended Generator has been released. You can download it on Cymenex's website, or through the RPG Maker official forum.", "New version released", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        If IsUpToDate() = "N" Then MessageBox.Show("Version " & serverVersion & " of the RPG Maker Extended Generator has been released. You can download it on Cymenex's website, or through the RPG Maker official forum.", "New version released", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Me.Close()
     End Sub

@@ -109,9 +109,6 @@ Public Class frmImportMVLike
         'Fourthly, the tag text box cannot be empty
 
         If prefix <> "" And authors <> "" And tags <> "" Then
-            Dim folder As String
-            folder = txtFolder.Text
-
             ' A missing prefix, author or tag is reported before a wrong folder.
             If Not is_folder_correct Then
                 can_import = False

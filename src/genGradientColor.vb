@@ -27,8 +27,7 @@ Public Class genGradientColor
     ''' </summary>
     Public Sub New(ByVal gradient_file As Bitmap, y As Integer)
         For i = 0 To gradient_file.Width - 1
-            Dim px As Color = gradient_file.GetPixel(i, y)
-            _colorArray.Add(px)
+            _colorArray.Add(gradient_file.GetPixel(i, y))
         Next
     End Sub
     ''' <summary>

@@ -126,9 +126,9 @@ Public Class genGradientColor
                         ' Slope per step between neighbouring stops; the divisor is their X
                         ' distance, never zero after the check above. Red 255 at X 0 to
                         ' red 0 at X 127 gives -255/127 ≈ -2.008; at z = 64, Int(126.496) = 126.
-                        Dim redSlope As Double = (red2 - red1) / CByte(.Item(i + 1).X - .Item(i).X)
-                        Dim greenSlope As Double = (green2 - green1) / CByte(.Item(i + 1).X - .Item(i).X)
-                        Dim blueSlope As Double = (blue2 - blue1) / CByte(.Item(i + 1).X - .Item(i).X)
+                        Dim redSlope As Double = (red2 - red1) / (.Item(i + 1).X - .Item(i).X)
+                        Dim greenSlope As Double = (green2 - green1) / (.Item(i + 1).X - .Item(i).X)
+                        Dim blueSlope As Double = (blue2 - blue1) / (.Item(i + 1).X - .Item(i).X)
                         ' Both ends are included, so a shared stop position is written by two
                         ' segments. z = 0 always reproduces stop i's own colour.
                         For j As Integer = .Item(i).X To .Item(i + 1).X

@@ -90,10 +90,10 @@ Public Class mzCharacter
         Dim offset_list As Dictionary(Of String, Object) = _json_definitions("offsets")
         For Each row As KeyValuePair(Of String, Object) In offset_list
             Dim part_name As String = row.Key
-            Dim x As Dictionary(Of String, Object) = row.Value
+            Dim offset As Dictionary(Of String, Object) = row.Value
             ' Offsets are kept only for parts in Patterns, so Offsets keys are always a subset
             ' of Patterns keys.
-            If _patterns.ContainsKey(part_name) Then _offsets.Add(part_name, New Point(x("x"), x("y")))
+            If _patterns.ContainsKey(part_name) Then _offsets.Add(part_name, New Point(offset("x"), offset("y")))
         Next
 
     End Sub

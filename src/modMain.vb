@@ -76,7 +76,7 @@ Public Module modMain
     ''' strings.
     ''' </summary>
     Public Function IsUpToDate() As String
-        serverVersion = CheckSeverVersion()
+        serverVersion = CheckServerVersion()
         If Not serverVersion Is Nothing Then
             If generatorVersion = serverVersion Then
                 uptodate = "Y"
@@ -98,7 +98,7 @@ Public Module modMain
     ''' reports "U". An empty file also gives Nothing, because ReadLine returns Nothing at end of
     ''' stream.
     ''' </summary>
-    Public Function CheckSeverVersion() As String
+    Public Function CheckServerVersion() As String
         If IsUpdateSiteAvailable() Then
             Try
                 Dim uVer As String = "http://update-site.example/rmxg.txt"
@@ -122,7 +122,7 @@ Public Module modMain
     End Function
 
     ''' <summary>
-    ''' Probes a different file than CheckSeverVersion reads. Any failure, including an HTTP error
+    ''' Probes a different file than CheckServerVersion reads. Any failure, including an HTTP error
     ''' status that makes GetResponse throw, returns False.
     ''' </summary>
     Public Function IsUpdateSiteAvailable() As Boolean

@@ -29,8 +29,8 @@ Partial Public Class genDatabase
             Dim template_count As Integer = reader.ReadInt32()
             For x As Integer = 1 To template_count
 
-                Dim tem, key As String
-                tem = reader.ReadString()
+                Dim template_name, key As String
+                template_name = reader.ReadString()
                 key = reader.ReadString()
 
                 Dim screen_x, screen_y, width, height, sheet_nx, sheet_ny As Integer
@@ -41,7 +41,7 @@ Partial Public Class genDatabase
                 sheet_nx = reader.ReadInt32()
                 sheet_ny = reader.ReadInt32()
 
-                Dim template As New genTemplate(key, tem, width, height)
+                Dim template As New genTemplate(key, template_name, width, height)
                 template.SetScreenLocation(screen_x, screen_y)
                 template.SetElementsPerSheet(sheet_nx, sheet_ny)
 
@@ -89,7 +89,7 @@ Partial Public Class genDatabase
                 If has_icon Then resource.AddIcon()
                 ' This is the prefix for keys in resource_files, for example
                 ' "OR_Hair_Long|ff-4|icon" for the icon.
-                Dim f As String = res_name & "|" & key & "|"
+                Dim filekey As String = res_name & "|" & key & "|"
 
                 resource.AddCategory(cat)
                 resource.SetPart(remarks)
@@ -121,7 +121,7 @@ Partial Public Class genDatabase
                 Next
 
                 If has_icon Then
-                    data.resource_files.Add(f & "icon", ReadFileFromStream(reader))
+                    data.resource_files.Add(filekey & "icon", ReadFileFromStream(reader))
                 Else
                     ' The RXGE layout always holds an icon block, so it is read and discarded even
                     ' when has_icon is False; skipping the read would misalign every later field.
@@ -169,13 +169,13 @@ Partial Public Class genDatabase
                             Dim file_data As Byte() = ReadFileFromStream(reader)
                             If name_in_folder Then
                                 resource.AddFile(def_name, genResource.RESOURCE_FILE_TYPE.Subfile, def_desc, def_key, mask_key, False)
-                                data.resource_files.Add(f & def_name, file_data)
+                                data.resource_files.Add(filekey & def_name, file_data)
                             End If
                         Else
                             Dim file_data As Byte() = ReadFileFromStream(reader)
                             If name_in_folder Then
                                 resource.AddFile(def_name & "_pic.png", genResource.RESOURCE_FILE_TYPE.MaskFile, def_desc, def_key, mask_key, False)
-                                data.resource_files.Add(f & def_name & "_pic.png", file_data)
+                                data.resource_files.Add(filekey & def_name & "_pic.png", file_data)
                             End If
                         End If
 
@@ -184,7 +184,7 @@ Partial Public Class genDatabase
                             Dim mask_data As Byte() = ReadFileFromStream(reader)
                             If name_in_folder Then
                                 resource.AddFile(def_name & "_mask.png", genResource.RESOURCE_FILE_TYPE.MaskFile, def_desc, def_key, mask_key, True)
-                                data.resource_files.Add(f & def_name & "_mask.png", mask_data)
+                                data.resource_files.Add(filekey & def_name & "_mask.png", mask_data)
                             End If
                         End If
 
@@ -221,10 +221,10 @@ Partial Public Class genDatabase
             Dim template_count As Integer = reader.ReadInt32()
             For x As Integer = 1 To template_count
 
-                Dim key, tem As String
+                Dim key, template_name As String
                 ' RXGE2 stores the key before the name, the reverse of RXGE.
                 key = reader.ReadString()
-                tem = reader.ReadString()
+                template_name = reader.ReadString()
 
                 Dim screen_x, screen_y, width, height, sheet_nx, sheet_ny As Integer
                 screen_x = reader.ReadInt32()
@@ -238,7 +238,7 @@ Partial Public Class genDatabase
                 ' writes them in.
                 Dim color_mode As Byte = reader.ReadByte()
 
-                Dim template As New genTemplate(key, tem, width, height)
+                Dim template As New genTemplate(key, template_name, width, height)
                 template.SetScreenLocation(screen_x, screen_y)
                 template.SetElementsPerSheet(sheet_nx, sheet_ny)
                 If color_mode = 1 Then

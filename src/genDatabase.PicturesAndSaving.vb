@@ -162,7 +162,6 @@ Partial Public Class genDatabase
         ' blank picture.
         If layers_pic Is Nothing Then Return Nothing
 
-        Dim layerList As List(Of String) = template.GetLayerList()
         Dim t_pic As Image = New Bitmap(template.GetWidth(), template.GetHeight())
         Dim t_g As Graphics = Graphics.FromImage(t_pic)
 
@@ -180,7 +179,6 @@ Partial Public Class genDatabase
         Return t_pic
     End Function
     Public Function GenerateCharacterImagePreviewFromLayers(ByVal layers As Dictionary(Of String, Dictionary(Of String, Image))) As Image
-        Dim timages As New Dictionary(Of String, Image)
         ' The preview canvas is the area covering all template rectangles, so each template is
         ' drawn at its own rectangle inside it.
         Dim tWidth As Integer = _templatesRectangle.Width

@@ -288,12 +288,10 @@ Partial Public Class genDatabase
 
     Public Function GetDeletedFileWithPartRemoval(part As String) As Integer()
         Dim count(1) As Integer
-        Dim rlist As New List(Of genResource)
         '0 = number of files to be deleted
         '1 = number of resources to be deleted because of that
         For Each Resource In _resources.Values
             Dim files_to_delete As Integer = 0
-            Dim filelist As New List(Of genResource.RESOURCE_FILE_DATA)
             For Each subfile In Resource.GetFiles
                 ' Every file's template and layer must exist, or the lookup throws
                 ' KeyNotFoundException.

@@ -337,14 +337,14 @@ Partial Public Class genDatabase
                 ' Each category is preceded by two lines that are skipped.
                 sr.ReadLine()
                 sr.ReadLine()
-                Dim [cObj] As New genCategory(sr.ReadLine())
+                Dim catObj As New genCategory(sr.ReadLine())
                 Dim itemCount As Integer = Val(sr.ReadLine)
-                Call AddLog(LOG_FILE.Database, "·· " & [cObj].GetName() & " - " & itemCount.ToString & " parts")
+                Call AddLog(LOG_FILE.Database, "·· " & catObj.GetName() & " - " & itemCount.ToString & " parts")
                 For j As Integer = 1 To itemCount
-                    [cObj].AddPart(sr.ReadLine())
+                    catObj.AddPart(sr.ReadLine())
                 Next
                 ' A repeated category name makes Dictionary.Add throw ArgumentException.
-                _categories.Add([cObj].GetName(), [cObj])
+                _categories.Add(catObj.GetName(), catObj)
 
             Next
         End Using
@@ -400,9 +400,9 @@ Partial Public Class genDatabase
                 Dim layerCount As Integer = Val(sr.ReadLine)
                 For j As Integer = 1 To layerCount
                     Dim layerName As String = sr.ReadLine
-                    Dim layerVar As String = sr.ReadLine
+                    Dim layerDescription As String = sr.ReadLine
                     Dim layerAsso As String = sr.ReadLine
-                    tempObj.AddLayer(layerName, layerVar, layerAsso)
+                    tempObj.AddLayer(layerName, layerDescription, layerAsso)
                     Call AddLog(LOG_FILE.Database, "····· " & layerName & " -- " & layerAsso)
                 Next
 
@@ -577,18 +577,18 @@ Partial Public Class genDatabase
                         Dim filePath As String = sr.ReadLine
                         Dim fileType As String = sr.ReadLine
                         Dim template As String = sr.ReadLine
-                        Dim version2 As String = sr.ReadLine
-                        Dim _extra As Boolean = False
+                        Dim layerKey As String = sr.ReadLine
+                        Dim isMaskFile As Boolean = False
                         Dim maskKey As String = ""
                         ' A Subfile entry carries one extra line holding its mask key. A MaskFile
                         ' entry carries one holding the mask flag. Any other type reads no further
                         ' line and adds no file.
                         If fileType = "Subfile" Then
                             maskKey = sr.ReadLine
-                            resObj.AddFile(filePath, genResource.RESOURCE_FILE_TYPE.Subfile, template, version2, maskKey, _extra)
+                            resObj.AddFile(filePath, genResource.RESOURCE_FILE_TYPE.Subfile, template, layerKey, maskKey, isMaskFile)
                         ElseIf fileType = "MaskFile" Then
-                            _extra = CBool(sr.ReadLine)
-                            resObj.AddFile(filePath, genResource.RESOURCE_FILE_TYPE.MaskFile, template, version2, maskKey, _extra)
+                            isMaskFile = CBool(sr.ReadLine)
+                            resObj.AddFile(filePath, genResource.RESOURCE_FILE_TYPE.MaskFile, template, layerKey, maskKey, isMaskFile)
                         End If
 
                     Next

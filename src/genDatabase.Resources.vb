@@ -107,18 +107,16 @@ Partial Public Class genDatabase
     End Sub
 
     Public Sub AddResourceNewTime(resource As genResource)
-        Dim copy_resource As genResource = resource
         ' The new key ends in the tick count in lower-case hexadecimal, a dash, and the resource
         ' count plus one; with four resources held the suffix is "-5". Add throws
         ' ArgumentException if the resulting key already exists.
-        copy_resource.ChangeTimeKey(DateTime.Now.Ticks.ToString("X").ToLower & "-" & (GetResourceCount() + 1).ToString)
-        _resources.Add(copy_resource.GetKey, copy_resource)
+        resource.ChangeTimeKey(DateTime.Now.Ticks.ToString("X").ToLower & "-" & (GetResourceCount() + 1).ToString)
+        _resources.Add(resource.GetKey, resource)
     End Sub
 
     Public Sub AddResourceNewTimeRXGE(resource As genResource)
-        Dim copy_resource As genResource = resource
-        copy_resource.ChangeTimeKeyRXGE(DateTime.Now.Ticks.ToString("X").ToLower & "-" & (GetResourceCount() + 1).ToString)
-        _resources.Add(copy_resource.GetKey, copy_resource)
+        resource.ChangeTimeKeyRXGE(DateTime.Now.Ticks.ToString("X").ToLower & "-" & (GetResourceCount() + 1).ToString)
+        _resources.Add(resource.GetKey, resource)
     End Sub
 
     Public Function GetResources() As Dictionary(Of String, genResource)

@@ -178,8 +178,7 @@ Partial Public Class genDatabase
     Public Function GetAllExistingTags() As List(Of String)
         Dim tlist As New List(Of String)
         For Each resource In _resources.Values
-            Dim taglist As List(Of String) = resource.GetTags
-            For Each tag In taglist
+            For Each tag In resource.GetTags
                 If Not tlist.Contains(tag) Then tlist.Add(tag)
             Next
         Next
@@ -187,14 +186,13 @@ Partial Public Class genDatabase
     End Function
 
     Public Function GetAllExistingAuthors() As List(Of String)
-        Dim tlist As New List(Of String)
+        Dim authorlist As New List(Of String)
         For Each resource In _resources.Values
-            Dim alist As List(Of String) = resource.GetAuthors
-            For Each author In alist
-                If Not tlist.Contains(author) Then tlist.Add(author)
+            For Each author In resource.GetAuthors
+                If Not authorlist.Contains(author) Then authorlist.Add(author)
             Next
         Next
-        Return tlist
+        Return authorlist
     End Function
 
     Public Function UpdateEverywhereMaskColor(key As String, new_value As genGradientColor) As List(Of genCharacter.CharacterElement)

@@ -9,20 +9,20 @@ Partial Public Class genDatabase
         Dim t As genTemplate = _templates(tkey)
         Dim tList_pic As New Dictionary(Of String, Image)       'Layers
         Dim tlList As List(Of String) = t.GetLayerList()        'Layers list
-        Dim temp As Image
+        Dim layer_pic As Image
         ' Colour modes other than Mask and Files produce an empty dictionary.
         If t.GetColorMode() = genTemplate.COLOR_MODE.Mask Then
             'Multi-layer generation
             For tj = tlList.Count To 1 Step -1
                 'Generating the layer picture
-                temp = GenerateLayerImagesForMaskfiles(t, tlList(tj - 1))
+                layer_pic = GenerateLayerImagesForMaskfiles(t, tlList(tj - 1))
                 ' Add throws if a layer name appears twice in the template's layer list.
-                If temp IsNot Nothing Then tList_pic.Add(tlList(tj - 1), temp)
+                If layer_pic IsNot Nothing Then tList_pic.Add(tlList(tj - 1), layer_pic)
             Next tj
         ElseIf t.GetColorMode() = genTemplate.COLOR_MODE.Files Then
             For tj = tlList.Count To 1 Step -1
-                temp = GenerateLayerImagesForSubfiles(t, tlList(tj - 1))
-                If temp IsNot Nothing Then tList_pic.Add(tlList(tj - 1), temp)
+                layer_pic = GenerateLayerImagesForSubfiles(t, tlList(tj - 1))
+                If layer_pic IsNot Nothing Then tList_pic.Add(tlList(tj - 1), layer_pic)
             Next tj
         End If
 
@@ -32,7 +32,7 @@ Partial Public Class genDatabase
         Dim t_pic As Image = New Bitmap(template.GetWidth(), template.GetHeight())
         Dim t_g As Graphics = Graphics.FromImage(t_pic)
 
-        Dim tResKey As String = template.GetKey()
+        Dim templatekey As String = template.GetKey()
 
         Dim thasData As Boolean = False
 
@@ -48,7 +48,7 @@ Partial Public Class genDatabase
             ' layer, the one earliest in the list is loaded last and wins.
             For i = rList.Count To 1 Step -1
                 Dim d As genResource.RESOURCE_FILE_DATA = rList(i - 1)
-                If d.TemplateKey = tResKey And d.LayerKey = layer Then
+                If d.TemplateKey = templatekey And d.LayerKey = layer Then
                     If d.IsMaskFile Then
                         tmask = LoadImage(GetResourceFolder() & d.Name)
                     Else
@@ -73,9 +73,9 @@ Partial Public Class genDatabase
                 Dim tOffset As New Point(0, 0)
                 ' Offsets are stored per template key; a part without one for this template stays
                 ' centred.
-                If part.offsets.ContainsKey(tResKey) Then
-                    tOffset.X = part.offsets(tResKey).X
-                    tOffset.Y = part.offsets(tResKey).Y
+                If part.offsets.ContainsKey(templatekey) Then
+                    tOffset.X = part.offsets(templatekey).X
+                    tOffset.Y = part.offsets(templatekey).Y
                 End If
 
                 ' Int floors, so the part is centred with any odd pixel going left or up. Example:

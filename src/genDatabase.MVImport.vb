@@ -97,7 +97,7 @@ Partial Public Class genDatabase
                                     Dim templateName As String = nameExploded(0)
                                     Dim layerName As String = nameExploded(1)
                                     Dim lcaseLayer As String = LCase(layerName)
-                                    Dim templateLayer As String = ""
+                                    Dim partName As String = ""
                                     Dim resourcePrefix As String = prefix & "_" & catName & "_"
                                     Dim mask As String = ""
                                     Dim icon As Boolean = False
@@ -109,13 +109,13 @@ Partial Public Class genDatabase
                                         ' the template's own spelling, so file names may differ in
                                         ' case from the template's layer names.
                                         If _templates(templateName).GetLCaseLayerList.Contains(lcaseLayer) Then
-                                            templateLayer = GetPartFromLCaseLayer(lcaseLayer)
+                                            partName = GetPartFromLCaseLayer(lcaseLayer)
                                             layerName = _templates(templateName).GetLayerRealNameFromLCase(lcaseLayer)
                                             ' The resource key is prefix, category, part and the
                                             ' third name segment. Every file sharing these,
                                             ' whatever its template or layer, ends up in the same
                                             ' resource.
-                                            resourcePrefix = resourcePrefix & templateLayer & "_" & nameExploded(2)
+                                            resourcePrefix = resourcePrefix & partName & "_" & nameExploded(2)
                                             processThis = True
                                         Else
                                             logTrace.Add("Layer " & layerName & " isn't associated with template " & dirName & ". The File " & filePath & " has been skipped.")
@@ -192,12 +192,12 @@ Partial Public Class genDatabase
                                             ' the count of keys dealt with in this run, plus one.
                                             ' For example, ticks 0x1F with 41 resources and none
                                             ' dealt with give "1f-42".
-                                            Dim resource_prefix As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + resourcesDealt.Count + 1).ToString
+                                            Dim resourceID As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + resourcesDealt.Count + 1).ToString
 
                                             resourcesDealt.Add(resourcePrefix)
-                                            _resources.Add(resourcePrefix, New genResource(resourcePrefix, resource_prefix))
+                                            _resources.Add(resourcePrefix, New genResource(resourcePrefix, resourceID))
                                             _resources(resourcePrefix).AddCategory(catName)
-                                            _resources(resourcePrefix).SetPart(templateLayer)
+                                            _resources(resourcePrefix).SetPart(partName)
 
                                             For Each author As String In mAuthors
                                                 _resources(resourcePrefix).AddAuthor(author)
@@ -346,7 +346,7 @@ Partial Public Class genDatabase
                             If Not (nameExploded.Count < 3) Then
                                 Dim templateName As String = nameExploded(0)
                                 Dim layerName As String = nameExploded(1)
-                                Dim templateLayer As String = ""
+                                Dim partName As String = ""
                                 Dim resourcePrefix As String = "MV_" & catName & "_"
                                 Dim mask As String = ""
                                 Dim icon As Boolean = False
@@ -357,8 +357,8 @@ Partial Public Class genDatabase
                                 ' here.
                                 If _templates.ContainsKey(templateName) Then
                                     If _templates(templateName).GetLayerList.Contains(layerName) Then
-                                        templateLayer = GetPartFromLayer(layerName)
-                                        resourcePrefix = resourcePrefix & templateLayer & "_" & nameExploded(2)
+                                        partName = GetPartFromLayer(layerName)
+                                        resourcePrefix = resourcePrefix & partName & "_" & nameExploded(2)
                                         processThis = True
                                     End If
                                 End If
@@ -421,12 +421,12 @@ Partial Public Class genDatabase
                                     End If
 
                                     If Not resourcesDealt.Contains(resourcePrefix) Then
-                                        Dim resource_prefix As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + resourcesDealt.Count + 1).ToString
+                                        Dim resourceID As String = DateTime.Now.Ticks.ToString("X").ToLower & "-" & (_resources.Count + resourcesDealt.Count + 1).ToString
 
                                         resourcesDealt.Add(resourcePrefix)
-                                        _resources.Add(resourcePrefix, New genResource(resourcePrefix, resource_prefix))
+                                        _resources.Add(resourcePrefix, New genResource(resourcePrefix, resourceID))
                                         _resources(resourcePrefix).AddCategory(catName)
-                                        _resources(resourcePrefix).SetPart(templateLayer)
+                                        _resources(resourcePrefix).SetPart(partName)
                                         _resources(resourcePrefix).AddAuthor("Kadokawa")
                                         _resources(resourcePrefix).AddTag("RPG Maker MV")
                                         ' Get Icon file here

@@ -1,17 +1,17 @@
 Partial Public Class genDatabase
 
     Public Sub ImportMZFolder(path As String, pbar As ProgressBar, lbl As Label)
-        Dim rwrRsc As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "resources.dat")
-        Dim rwrGrad As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "gradient.dat")
+        Dim resourceWriter As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "resources.dat")
+        Dim gradWriter As IO.StreamWriter = GetSafeStreamWriter(GetDatabaseFolder() & "gradient.dat")
 
         Dim usepbar As Boolean
 
-        If rwrRsc IsNot Nothing Then
+        If resourceWriter IsNot Nothing Then
             ' Later paths are built by plain concatenation, so the root must end with a backslash.
             If Microsoft.VisualBasic.Right(path, 1) <> "\" Then path = path & "\"
 
             usepbar = (pbar IsNot Nothing)
-            Dim prevResources As New List(Of String)
+            Dim createdResources As New List(Of String)
 
             ' This counting pass walks the same folders as the import loop, so the progress bar
             ' maximum covers every file, including ones that are later skipped.
@@ -62,19 +62,19 @@ Partial Public Class genDatabase
                             ' Names are split on "_": piece 0 is the template, piece 1 the layer,
                             ' piece 2 the part number, and the last piece is the type suffix.
                             ' Names with fewer than three pieces are ignored.
-                            Dim tname() As String = Split(IO.Path.GetFileNameWithoutExtension(filePath), "_")
-                            If tname.Count < 3 Then
+                            Dim namePieces() As String = Split(IO.Path.GetFileNameWithoutExtension(filePath), "_")
+                            If namePieces.Count < 3 Then
                                 'skip...
                             Else
-                                Dim mtemplateID As String = tname(0)
-                                Dim mlayerID As String = tname(1)
+                                Dim mtemplateID As String = namePieces(0)
+                                Dim mlayerID As String = namePieces(1)
 
                                 Dim mpart As String = ""
-                                Dim mid As String = "MZ_" & catName & "_"
+                                Dim resourceKey As String = "MZ_" & catName & "_"
                                 Dim mmask As String = ""
                                 Dim mgrd1 As Boolean = False
                                 Dim mgrd2 As Boolean = False
-                                Dim mcont As Boolean = False
+                                Dim processThis As Boolean = False
 
                                 If _templates.ContainsKey(mtemplateID) Then
                                     If _templates(mtemplateID).GetLayerList().Contains(mlayerID) Then
@@ -83,18 +83,18 @@ Partial Public Class genDatabase
                                         ' The key is built from category, part and part number,
                                         ' e.g. MZ_Female_Body_p01. Files from different templates
                                         ' or layers that share it are merged into one resource.
-                                        mid = mid & mpart & "_" & tname(2)
-                                        mcont = True
+                                        resourceKey = resourceKey & mpart & "_" & namePieces(2)
+                                        processThis = True
                                     End If
                                 End If
                                 ' Only files whose template is known and whose layer belongs to
                                 ' that template are imported. The rest are dropped without a log
                                 ' entry.
-                                If mcont Then
+                                If processThis Then
                                     'file must be added to the database...
 
-                                    Dim stype As String = tname(tname.Count - 1)
-                                    Dim scolor As String = ""
+                                    Dim stype As String = namePieces(namePieces.Count - 1)
+                                    Dim finalName As String = ""
                                     ' Exact "c" must be tested before the "starts with c" branch,
                                     ' because "c" also starts with c.
                                     If stype = "c" Then
@@ -104,18 +104,18 @@ Partial Public Class genDatabase
 
                                         ' Joins pieces 3 up to the second-to-last, leaving out the
                                         ' suffix: Male_Body_p01_c gives p01.
-                                        For x = 3 To tname.Count - 1
-                                            If scolor.Length > 0 Then scolor = scolor & "_"
-                                            scolor = scolor & tname(x - 1)
+                                        For x = 3 To namePieces.Count - 1
+                                            If finalName.Length > 0 Then finalName = finalName & "_"
+                                            finalName = finalName & namePieces(x - 1)
                                         Next
                                     ElseIf Microsoft.VisualBasic.Left(stype, 1) = "c" Then
                                         mgrd2 = True
                                         mgrd1 = False
                                         mmask = ""
 
-                                        For x = 3 To tname.Count - 1
-                                            If scolor.Length > 0 Then scolor = scolor & "_"
-                                            scolor = scolor & tname(x - 1)
+                                        For x = 3 To namePieces.Count - 1
+                                            If finalName.Length > 0 Then finalName = finalName & "_"
+                                            finalName = finalName & namePieces(x - 1)
                                         Next
                                     ElseIf Microsoft.VisualBasic.Left(stype, 1) = "m" Then
                                         mgrd2 = True
@@ -124,9 +124,9 @@ Partial Public Class genDatabase
 
                                         ' With a mask suffix, the piece before it is dropped as
                                         ' well: A_B_p01_c_m003 gives p01.
-                                        For x = 3 To tname.Count - 2
-                                            If scolor.Length > 0 Then scolor = scolor & "_"
-                                            scolor = scolor & tname(x - 1)
+                                        For x = 3 To namePieces.Count - 2
+                                            If finalName.Length > 0 Then finalName = finalName & "_"
+                                            finalName = finalName & namePieces(x - 1)
                                         Next
                                     Else
                                         mgrd2 = False
@@ -134,62 +134,62 @@ Partial Public Class genDatabase
                                         mmask = ""
                                         ' A name with no recognised suffix keeps every piece from
                                         ' the third on.
-                                        For x = 3 To tname.Count
-                                            If scolor.Length > 0 Then scolor = scolor & "_"
-                                            scolor = scolor & tname(x - 1)
+                                        For x = 3 To namePieces.Count
+                                            If finalName.Length > 0 Then finalName = finalName & "_"
+                                            finalName = finalName & namePieces(x - 1)
                                         Next
                                     End If
 
                                     ' The first time a key is met in this run, any stored resource
                                     ' with that key is deleted, so a re-import replaces its files
                                     ' instead of appending to them.
-                                    If _resources.ContainsKey(mid) And Not prevResources.Contains(mid) Then
-                                        DeleteResource(mid)
+                                    If _resources.ContainsKey(resourceKey) And Not createdResources.Contains(resourceKey) Then
+                                        DeleteResource(resourceKey)
                                     End If
-                                    ' prevResources holds the keys created in this run, so later
+                                    ' createdResources holds the keys created in this run, so later
                                     ' files for the same key are added to that resource.
-                                    If Not prevResources.Contains(mid) Then
+                                    If Not createdResources.Contains(resourceKey) Then
                                         ' The ID is the current tick count in lowercase hex plus
                                         ' the resource count and the count of keys created in this
                                         ' run, plus one. With 41 resources and none created yet the
                                         ' suffix is -42. It grows with each key even when a
                                         ' re-import deletes one first, which separates resources
                                         ' created within the same tick.
-                                        Dim rsID As String = DateTime.Now().Ticks.ToString("X").ToLower & "-" & (_resources.Count + prevResources.Count + 1).ToString
-                                        prevResources.Add(mid)
-                                        _resources.Add(mid, New genResource(mid, rsID))
-                                        _resources(mid).AddCategory(catName)
-                                        _resources(mid).SetPart(mpart)
-                                        _resources(mid).AddAuthor("Kadokawa")
-                                        _resources(mid).AddTag("RPG Maker MZ")
+                                        Dim rsID As String = DateTime.Now().Ticks.ToString("X").ToLower & "-" & (_resources.Count + createdResources.Count + 1).ToString
+                                        createdResources.Add(resourceKey)
+                                        _resources.Add(resourceKey, New genResource(resourceKey, rsID))
+                                        _resources(resourceKey).AddCategory(catName)
+                                        _resources(resourceKey).SetPart(mpart)
+                                        _resources(resourceKey).AddAuthor("Kadokawa")
+                                        _resources(resourceKey).AddTag("RPG Maker MZ")
 
-                                        ' Example: layer Cloak1 in category Female with scolor p01
+                                        ' Example: layer Cloak1 in category Female with finalName p01
                                         ' gives path\Variation\Female\icon_Cloak_p01.png. An
                                         ' unknown layer maps to "", giving icon__p01.png.
-                                        Dim iconPath As String = path & "Variation\" & catName & "\icon_" & ConvertMZLayerToIcon(mlayerID) & "_" & scolor & ".png"
+                                        Dim iconPath As String = path & "Variation\" & catName & "\icon_" & ConvertMZLayerToIcon(mlayerID) & "_" & finalName & ".png"
                                         If IO.File.Exists(iconPath) Then
-                                            _resources(mid).AddIcon()
-                                            Dim fcd As FILE_COPY_DATA
-                                            fcd.source = iconPath
-                                            fcd.destination = _resources(mid).GetIconPath()
-                                            totfiles.Add(fcd)
+                                            _resources(resourceKey).AddIcon()
+                                            Dim iconCopy As FILE_COPY_DATA
+                                            iconCopy.source = iconPath
+                                            iconCopy.destination = _resources(resourceKey).GetIconPath()
+                                            totfiles.Add(iconCopy)
                                         Else
                                             ' When no icon file exists, the three body base parts
                                             ' get a built-in image. Any other resource gets no
                                             ' icon and a trace warning.
-                                            If mid = "MZ_Female_Body_p01" Then
-                                                _resources(mid).AddIcon()
+                                            If resourceKey = "MZ_Female_Body_p01" Then
+                                                _resources(resourceKey).AddIcon()
                                                 ' A built-in icon is written at once rather than
                                                 ' queued, since it has no source file to copy.
-                                                My.Resources.bodyF.Save(_resources(mid).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
-                                            ElseIf mid = "MZ_Kid_Body_p01" Then
-                                                _resources(mid).AddIcon()
-                                                My.Resources.bodyK.Save(_resources(mid).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
-                                            ElseIf mid = "MZ_Male_Body_p01" Then
-                                                _resources(mid).AddIcon()
-                                                My.Resources.bodyM.Save(_resources(mid).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
+                                                My.Resources.bodyF.Save(_resources(resourceKey).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
+                                            ElseIf resourceKey = "MZ_Kid_Body_p01" Then
+                                                _resources(resourceKey).AddIcon()
+                                                My.Resources.bodyK.Save(_resources(resourceKey).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
+                                            ElseIf resourceKey = "MZ_Male_Body_p01" Then
+                                                _resources(resourceKey).AddIcon()
+                                                My.Resources.bodyM.Save(_resources(resourceKey).GetIconPath().Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
                                             Else
-                                                AddLog(LOG_FILE.Trace, "WARNING - Imported icon not found for resource " & mid)
+                                                AddLog(LOG_FILE.Trace, "WARNING - Imported icon not found for resource " & resourceKey)
                                             End If
 
                                         End If
@@ -198,17 +198,17 @@ Partial Public Class genDatabase
                                     ' c-prefixed suffixes. All others pass whether they are the
                                     ' plain "c" gradient type.
                                     If mgrd2 Then
-                                        _resources(mid).AddFile(mtemplateID, mlayerID, mmask)
+                                        _resources(resourceKey).AddFile(mtemplateID, mlayerID, mmask)
                                     Else
-                                        _resources(mid).AddFile(mtemplateID, mlayerID, mgrd1)
+                                        _resources(resourceKey).AddFile(mtemplateID, mlayerID, mgrd1)
                                     End If
 
-                                    Dim fcd2 As FILE_COPY_DATA
-                                    fcd2.source = filePath
+                                    Dim fileCopy As FILE_COPY_DATA
+                                    fileCopy.source = filePath
                                     ' The destination depends on the file name just added, so this
                                     ' must stay right after AddFile.
-                                    fcd2.destination = GetResourceFolder() & _resources(mid).GetLatestAddedFileName()
-                                    totfiles.Add(fcd2)
+                                    fileCopy.destination = GetResourceFolder() & _resources(resourceKey).GetLatestAddedFileName()
+                                    totfiles.Add(fileCopy)
                                 End If
                             End If
                         Next
@@ -226,7 +226,7 @@ Partial Public Class genDatabase
             Application.DoEvents()
             ParallelFileCopy(totfiles, Nothing)
 
-            SaveResourceDatabase(rwrRsc)
+            SaveResourceDatabase(resourceWriter)
 
             lbl.Text = "Reading gradient files..."
             Dim pathGrad As String = path & "gradients.png"
@@ -283,35 +283,35 @@ Partial Public Class genDatabase
                 End If
             Next
 
-            SaveGradientDatabase(rwrGrad)
+            SaveGradientDatabase(gradWriter)
 
             If usepbar Then pbar.Value = pbar.Maximum
         Else
             ' Opening gradient.dat emptied it, so it gets the unchanged gradients back.
-            If rwrGrad IsNot Nothing Then SaveGradientDatabase(rwrGrad)
+            If gradWriter IsNot Nothing Then SaveGradientDatabase(gradWriter)
             generatorDatabase.ErrorSavingDatabase()
         End If
     End Sub
 
     'this function is needed because the masks ID are hardcoded in the layer arrays in RMMMZ, and changed compared to RMMV
-    Public Function GetMaskKeyFromID(mid As String) As String
-        Dim vorig As List(Of String) = {"MV_Skin", "MV_Eyes", "MV_Hair1", "MV_Hair2", "MV_FMark", "MV_BEar", "MV_Cloth1", "MV_Cloth2", "MV_Cloth3", "MV_Cloth4",
+    Public Function GetMaskKeyFromID(maskID As String) As String
+        Dim mvKeys As List(Of String) = {"MV_Skin", "MV_Eyes", "MV_Hair1", "MV_Hair2", "MV_FMark", "MV_BEar", "MV_Cloth1", "MV_Cloth2", "MV_Cloth3", "MV_Cloth4",
                                  "MV_Cloak1", "MV_Cloak2", "MV_AccA1", "MV_AccA2", "MV_AccA3", "MV_AccB1", "MV_AccB2", "MV_AccB3", "MV_AccB4",
                                  "MV_Glasses1", "MV_Glasses2", "MV_Glasses3", "MV_Tail", "MV_Wing"}.ToList
-        Dim vnew As List(Of String) = {"MZ_Skin", "MZ_Eyes", "MZ_Hair1", "MZ_Hair2", "MZ_FMark", "MZ_BEar", "MZ_Cloth1", "MZ_Cloth2", "MZ_Cloth3", "MZ_Cloth4",
+        Dim mzKeys As List(Of String) = {"MZ_Skin", "MZ_Eyes", "MZ_Hair1", "MZ_Hair2", "MZ_FMark", "MZ_BEar", "MZ_Cloth1", "MZ_Cloth2", "MZ_Cloth3", "MZ_Cloth4",
                                  "MZ_Cloak1", "MZ_Cloak2", "MZ_AccA1", "MZ_AccA2", "MZ_AccA3", "MZ_AccB1", "MZ_AccB2", "MZ_AccB3", "MZ_AccB4",
                                  "MZ_Glasses1", "MZ_Glasses2", "MZ_Glasses3", "MZ_Tail", "MZ_Wing"}.ToList
         ' The last three characters give a 1-based index: "m003" gives index 2, MZ_Hair1.
         ' Non-numeric text makes Val return 0, giving -1, which returns "".
-        Dim ind As Integer = CInt(Val(Microsoft.VisualBasic.Right(mid, 3))) - 1
-        If ind > -1 And ind < vnew.Count Then
+        Dim ind As Integer = CInt(Val(Microsoft.VisualBasic.Right(maskID, 3))) - 1
+        If ind > -1 And ind < mzKeys.Count Then
             ' The MZ name is preferred, and the MV name is tried only when the MZ name is absent.
-            If _maskcolors.ContainsKey(vnew(ind)) Then
+            If _maskcolors.ContainsKey(mzKeys(ind)) Then
                 'new was found
-                Return _maskcolors(vnew(ind)).GetKey()
-            ElseIf _maskcolors.ContainsKey(vorig(ind)) Then
+                Return _maskcolors(mzKeys(ind)).GetKey()
+            ElseIf _maskcolors.ContainsKey(mvKeys(ind)) Then
                 'old was found
-                Return _maskcolors(vorig(ind)).GetKey()
+                Return _maskcolors(mvKeys(ind)).GetKey()
             Else
                 'nothing is found...?
                 Return ("")
@@ -323,15 +323,15 @@ Partial Public Class genDatabase
     ''' <summary>
     ''' Same index rule as GetMaskKeyFromID, but only the MZ names are looked up.
     ''' </summary>
-    Public Function GetMZMaskKeyFromID(mid As String) As String
-        Dim vnew As List(Of String) = {"MZ_Skin", "MZ_Eyes", "MZ_Hair1", "MZ_Hair2", "MZ_FMark", "MZ_BEar", "MZ_Cloth1", "MZ_Cloth2", "MZ_Cloth3", "MZ_Cloth4",
+    Public Function GetMZMaskKeyFromID(maskID As String) As String
+        Dim mzKeys As List(Of String) = {"MZ_Skin", "MZ_Eyes", "MZ_Hair1", "MZ_Hair2", "MZ_FMark", "MZ_BEar", "MZ_Cloth1", "MZ_Cloth2", "MZ_Cloth3", "MZ_Cloth4",
                                  "MZ_Cloak1", "MZ_Cloak2", "MZ_AccA1", "MZ_AccA2", "MZ_AccA3", "MZ_AccB1", "MZ_AccB2", "MZ_AccB3", "MZ_AccB4",
                                  "MZ_Glasses1", "MZ_Glasses2", "MZ_Glasses3", "MZ_Tail", "MZ_Wing"}.ToList
-        Dim ind As Integer = CInt(Val(Microsoft.VisualBasic.Right(mid, 3))) - 1
-        If ind > -1 And ind < vnew.Count Then
-            If _maskcolors.ContainsKey(vnew(ind)) Then
+        Dim ind As Integer = CInt(Val(Microsoft.VisualBasic.Right(maskID, 3))) - 1
+        If ind > -1 And ind < mzKeys.Count Then
+            If _maskcolors.ContainsKey(mzKeys(ind)) Then
                 'new was found
-                Return _maskcolors(vnew(ind)).GetKey()
+                Return _maskcolors(mzKeys(ind)).GetKey()
             Else
                 'nothing is found...?
                 Return ("")
@@ -343,15 +343,15 @@ Partial Public Class genDatabase
     ''' <summary>
     ''' Same index rule as GetMaskKeyFromID, but only the MV names are looked up.
     ''' </summary>
-    Public Function GetMVMaskKeyFromID(mid As String) As String
-        Dim vorig As List(Of String) = {"MV_Skin", "MV_Eyes", "MV_Hair1", "MV_Hair2", "MV_FMark", "MV_BEar", "MV_Cloth1", "MV_Cloth2", "MV_Cloth3", "MV_Cloth4",
+    Public Function GetMVMaskKeyFromID(maskID As String) As String
+        Dim mvKeys As List(Of String) = {"MV_Skin", "MV_Eyes", "MV_Hair1", "MV_Hair2", "MV_FMark", "MV_BEar", "MV_Cloth1", "MV_Cloth2", "MV_Cloth3", "MV_Cloth4",
                                  "MV_Cloak1", "MV_Cloak2", "MV_AccA1", "MV_AccA2", "MV_AccA3", "MV_AccB1", "MV_AccB2", "MV_AccB3", "MV_AccB4",
                                  "MV_Glasses1", "MV_Glasses2", "MV_Glasses3", "MV_Tail", "MV_Wing"}.ToList
-        Dim ind As Integer = CInt(Val(Microsoft.VisualBasic.Right(mid, 3))) - 1
-        If ind > -1 And ind < vorig.Count Then
-            If _maskcolors.ContainsKey(vorig(ind)) Then
+        Dim ind As Integer = CInt(Val(Microsoft.VisualBasic.Right(maskID, 3))) - 1
+        If ind > -1 And ind < mvKeys.Count Then
+            If _maskcolors.ContainsKey(mvKeys(ind)) Then
                 'old was found
-                Return _maskcolors(vorig(ind)).GetKey()
+                Return _maskcolors(mvKeys(ind)).GetKey()
             Else
                 'nothing is found...?
                 Return ("")

@@ -100,8 +100,8 @@ Partial Public Class genDatabase
                                     Dim partName As String = ""
                                     Dim resourcePrefix As String = prefix & "_" & catName & "_"
                                     Dim mask As String = ""
-                                    Dim icon As Boolean = False
-                                    Dim readFile As Boolean = False
+                                    Dim isMaskFile As Boolean = False
+                                    Dim isSubfile As Boolean = False
                                     Dim processThis As Boolean = False
 
                                     If _templates.ContainsKey(templateName) Then
@@ -126,9 +126,9 @@ Partial Public Class genDatabase
 
                                     If processThis Then
                                         ' The last underscore segment decides how a file is
-                                        ' registered. Exactly "c" marks an icon layer, a "c"
+                                        ' registered. Exactly "c" marks the mask file, a "c"
                                         ' prefix a plain layer, an "m" prefix a masked layer, and
-                                        ' anything else a non-icon layer. finalName joins the
+                                        ' anything else the picture. finalName joins the
                                         ' segments from index 2 on, minus the trailing ones. For
                                         ' "T_Face_p01_c1" it is "p01". For "T_Face_p01_c1_m2" the
                                         ' mask branch drops the last two segments and also gives
@@ -137,8 +137,8 @@ Partial Public Class genDatabase
                                         Dim lastPart As String = nameExploded(nameExploded.Count - 1)
                                         Dim finalName As String = ""
                                         If lastPart = "c" Then
-                                            icon = True
-                                            readFile = False
+                                            isMaskFile = True
+                                            isSubfile = False
                                             mask = ""
                                             For i As Integer = 3 To nameExploded.Count - 1
                                                 If finalName.Length > 0 Then
@@ -147,8 +147,8 @@ Partial Public Class genDatabase
                                                 finalName = finalName & nameExploded(i - 1)
                                             Next
                                         ElseIf Left(lastPart, 1) = "c" Then
-                                            readFile = True
-                                            icon = False
+                                            isSubfile = True
+                                            isMaskFile = False
                                             mask = ""
                                             For i As Integer = 3 To nameExploded.Count - 1
                                                 If finalName.Length > 0 Then
@@ -157,8 +157,8 @@ Partial Public Class genDatabase
                                                 finalName = finalName & nameExploded(i - 1)
                                             Next
                                         ElseIf Left(lastPart, 1) = "m" Then
-                                            readFile = True
-                                            icon = False
+                                            isSubfile = True
+                                            isMaskFile = False
                                             mask = GetMaskKeyFromID(lastPart)
                                             For i As Integer = 3 To nameExploded.Count - 2
                                                 If finalName.Length > 0 Then
@@ -167,8 +167,8 @@ Partial Public Class genDatabase
                                                 finalName = finalName & nameExploded(i - 1)
                                             Next
                                         Else
-                                            readFile = False
-                                            icon = False
+                                            isSubfile = False
+                                            isMaskFile = False
                                             mask = ""
                                             For i As Integer = 3 To nameExploded.Count
                                                 If finalName.Length > 0 Then
@@ -220,10 +220,10 @@ Partial Public Class genDatabase
                                             End If
                                         End If
 
-                                        If readFile Then
+                                        If isSubfile Then
                                             _resources(resourcePrefix).AddFile(templateName, layerName, mask)
                                         Else
-                                            _resources(resourcePrefix).AddFile(templateName, layerName, icon)
+                                            _resources(resourcePrefix).AddFile(templateName, layerName, isMaskFile)
                                         End If
 
                                         Dim copyData As New FILE_COPY_DATA
@@ -349,8 +349,8 @@ Partial Public Class genDatabase
                                 Dim partName As String = ""
                                 Dim resourcePrefix As String = "MV_" & catName & "_"
                                 Dim mask As String = ""
-                                Dim icon As Boolean = False
-                                Dim readFile As Boolean = False
+                                Dim isMaskFile As Boolean = False
+                                Dim isSubfile As Boolean = False
                                 Dim processThis As Boolean = False
 
                                 ' Files whose template or layer is unknown are skipped silently
@@ -370,8 +370,8 @@ Partial Public Class genDatabase
                                     Dim finalName As String = ""
                                     Dim copyData As New FILE_COPY_DATA
                                     If lastPart = "c" Then
-                                        icon = True
-                                        readFile = False
+                                        isMaskFile = True
+                                        isSubfile = False
                                         mask = ""
                                         For i As Integer = 3 To nameExploded.Count - 1
                                             If finalName.Length > 0 Then
@@ -381,8 +381,8 @@ Partial Public Class genDatabase
                                         Next
                                     Else
                                         If Left(lastPart, 1) = "c" Then
-                                            readFile = True
-                                            icon = False
+                                            isSubfile = True
+                                            isMaskFile = False
                                             mask = ""
                                             For i As Integer = 3 To nameExploded.Count - 1
                                                 If finalName.Length > 0 Then
@@ -392,8 +392,8 @@ Partial Public Class genDatabase
                                             Next
                                         Else
                                             If Left(lastPart, 1) = "m" Then
-                                                readFile = True
-                                                icon = False
+                                                isSubfile = True
+                                                isMaskFile = False
                                                 mask = GetMaskKeyFromID(lastPart)
                                                 For i As Integer = 3 To nameExploded.Count - 2
                                                     If finalName.Length > 0 Then
@@ -402,8 +402,8 @@ Partial Public Class genDatabase
                                                     finalName = finalName & nameExploded(i - 1)
                                                 Next
                                             Else
-                                                readFile = False
-                                                icon = False
+                                                isSubfile = False
+                                                isMaskFile = False
                                                 mask = ""
                                                 For i As Integer = 3 To nameExploded.Count
                                                     If finalName.Length > 0 Then
@@ -458,10 +458,10 @@ Partial Public Class genDatabase
                                     End If
 
 
-                                    If readFile Then
+                                    If isSubfile Then
                                         _resources(resourcePrefix).AddFile(templateName, layerName, mask)
                                     Else
-                                        _resources(resourcePrefix).AddFile(templateName, layerName, icon)
+                                        _resources(resourcePrefix).AddFile(templateName, layerName, isMaskFile)
                                     End If
 
                                     copyData.source = filePath

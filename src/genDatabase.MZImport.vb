@@ -72,8 +72,8 @@ Partial Public Class genDatabase
                                 Dim mpart As String = ""
                                 Dim resourceKey As String = "MZ_" & catName & "_"
                                 Dim mmask As String = ""
-                                Dim mgrd1 As Boolean = False
-                                Dim mgrd2 As Boolean = False
+                                Dim isMaskFile As Boolean = False
+                                Dim isSubfile As Boolean = False
                                 Dim processThis As Boolean = False
 
                                 If _templates.ContainsKey(mtemplateID) Then
@@ -98,8 +98,8 @@ Partial Public Class genDatabase
                                     ' Exact "c" must be tested before the "starts with c" branch,
                                     ' because "c" also starts with c.
                                     If stype = "c" Then
-                                        mgrd1 = True
-                                        mgrd2 = False
+                                        isMaskFile = True
+                                        isSubfile = False
                                         mmask = ""
 
                                         ' Joins pieces 3 up to the second-to-last, leaving out the
@@ -109,8 +109,8 @@ Partial Public Class genDatabase
                                             finalName = finalName & namePieces(x - 1)
                                         Next
                                     ElseIf Microsoft.VisualBasic.Left(stype, 1) = "c" Then
-                                        mgrd2 = True
-                                        mgrd1 = False
+                                        isSubfile = True
+                                        isMaskFile = False
                                         mmask = ""
 
                                         For x = 3 To namePieces.Count - 1
@@ -118,8 +118,8 @@ Partial Public Class genDatabase
                                             finalName = finalName & namePieces(x - 1)
                                         Next
                                     ElseIf Microsoft.VisualBasic.Left(stype, 1) = "m" Then
-                                        mgrd2 = True
-                                        mgrd1 = False
+                                        isSubfile = True
+                                        isMaskFile = False
                                         mmask = GetMaskKeyFromID(stype)
 
                                         ' With a mask suffix, the piece before it is dropped as
@@ -129,8 +129,8 @@ Partial Public Class genDatabase
                                             finalName = finalName & namePieces(x - 1)
                                         Next
                                     Else
-                                        mgrd2 = False
-                                        mgrd1 = False
+                                        isSubfile = False
+                                        isMaskFile = False
                                         mmask = ""
                                         ' A name with no recognised suffix keeps every piece from
                                         ' the third on.
@@ -194,13 +194,13 @@ Partial Public Class genDatabase
 
                                         End If
                                     End If
-                                    ' Mask-type files pass the mask key, which is empty for
+                                    ' Subfiles pass the mask key, which is empty for
                                     ' c-prefixed suffixes. All others pass whether they are the
-                                    ' plain "c" gradient type.
-                                    If mgrd2 Then
+                                    ' plain "c" mask file.
+                                    If isSubfile Then
                                         _resources(resourceKey).AddFile(mtemplateID, mlayerID, mmask)
                                     Else
-                                        _resources(resourceKey).AddFile(mtemplateID, mlayerID, mgrd1)
+                                        _resources(resourceKey).AddFile(mtemplateID, mlayerID, isMaskFile)
                                     End If
 
                                     Dim fileCopy As FILE_COPY_DATA

@@ -489,7 +489,7 @@ Partial Public Class genDatabase
         Try
             Using bsr As New IO.BinaryReader(New IO.FileStream(path, IO.FileMode.Open, IO.FileAccess.Read))
                 Dim bh As UInt32 = bsr.ReadUInt32()
-                If CLng(bh) = UInt32.MaxValue Then
+                If bh = UInt32.MaxValue Then
                     Dim header As String = bsr.ReadString()
                     If header = "RXGE" Then
                         res = True

@@ -229,8 +229,8 @@ Partial Public Class genDatabase
             SaveResourceDatabase(resourceWriter)
 
             lbl.Text = "Reading gradient files..."
-            Dim pathGrad As String = path & "gradients.png"
-            Dim gradList As New List(Of genGradientColor)
+            Dim pathGrad As String
+            Dim gradList As List(Of genGradientColor)
 
             ' Names are numbered by row position in the file. A colour whose category and colour
             ' string are already stored is skipped, so re-importing adds no duplicates.

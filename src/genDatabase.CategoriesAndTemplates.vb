@@ -367,7 +367,6 @@ Partial Public Class genDatabase
 
     Public Sub DeleteTemplate(tkey As String)
         Dim EmptyKeys As New List(Of String)
-        Dim t_dir As String
         ' Files to drop are gathered first and removed after the scan. Emptied groups are deleted
         ' only after the loop over _resources ends, so no collection is changed while it is being
         ' enumerated. Any group left with no files is deleted, including one that was already
@@ -389,9 +388,7 @@ Partial Public Class genDatabase
         For Each key In EmptyKeys
             Me.DeleteEmptyResource(key)
         Next
-        t_dir = modMain.GetResourceFolder() & tkey
-
-        SafeDirectoryRemoval(t_dir)
+        SafeDirectoryRemoval(modMain.GetResourceFolder() & tkey)
     End Sub
 
     Public Sub DeleteTemplateLayer(tkey As String, lkey As String)
